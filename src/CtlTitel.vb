@@ -1,0 +1,34 @@
+' Title banner control whose Load handler registers its own message writer, which the designer
+' half's Dispose unregisters; clicking the logo picture opens a web address.
+Imports log4net
+Imports log4net.Core
+
+Public Class CtlTitel
+
+
+    'Eventlog-Konfugguration
+    Private Shared ReadOnly Log As ILog = LogManager.GetLogger(GetType(CtlTitel))
+    Private WithEvents _eGlobalEvent As New SolmeFen.ClsMsgWriter
+
+
+    Private Sub TitelCtl_Load(sender As Object, e As EventArgs) Handles Me.Load
+
+
+        Log.Logger.Log(Nothing, Level.Verbose, "+++", Nothing)
+
+        ' Register Meldungs Handler
+        _eGlobalEvent.Register()
+
+
+    End Sub
+
+    Private Sub BrarivikLogo_Click(sender As Object, e As EventArgs) Handles BrarivikLogo.Click
+
+
+        ' Starting a URL works here because .NET Framework's Process.Start uses shell execution by
+        ' default.
+        System.Diagnostics.Process.Start("https://www.vendor.example")
+
+
+    End Sub
+End Class
