@@ -1486,4 +1486,32 @@ Partial Public Class CtlComponent
     Private Sub CtlVersionHistory_Size_Changed(sender As Object, e As EventArgs) Handles CtlVersionHistory.Size_Changed
 
     End Sub
+
+    ''' <summary>
+    ''' Opens the row to show the info text, and the version history when it is switched on, or
+    ''' closes an open row.
+    ''' </summary>
+    Public Sub ShowPackageInfos()
+        Log.Logger.Log(Nothing, log4net.Core.Level.Verbose, "+++", Nothing)
+        If _componentIsClosed Then
+            CtlVersionHistory.Visible = _utilities.ShowVersionHistory
+            ShowComponent()
+        Else
+            CloseComponent()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Restores the selection stored in the settings under the package file name: a negative
+    ''' value is selected, 0 is not, and nothing stored leaves the box as it is.
+    ''' </summary>
+    Public Sub RestoreComponentState()
+        Log.Logger.Log(Nothing, log4net.Core.Level.Verbose, "+++", Nothing)
+        Dim stored As Integer = _utilities.MySettings.ItemIntData(_myElement.Filename)
+        If stored <> Integer.MinValue And SelectCheckbox.Enabled Then
+            _bchkBoxSelectNoEvent = True
+            SelectCheckbox.Checked = stored < 0
+            _bchkBoxSelectNoEvent = False
+        End If
+    End Sub
 End Class

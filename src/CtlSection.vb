@@ -528,4 +528,18 @@ Public Class CtlSection
         Next
     End Sub
 
+
+    ''' <summary>
+    ''' A click on the expander or the section name opens or closes the section and keeps the
+    ''' state in the settings for the next start.
+    ''' </summary>
+    Private Sub SectionExpander_Click(sender As Object, e As EventArgs)
+        SwitchExpanded()
+        _utilities.MySettings("Section " & SectionName.Text) = Not IsSectionClosed
+        _eGlobalEvent.Send("Event", "SectionContainerFocus", "", "")
+    End Sub
+
+    Private Sub SectionName_Click(sender As Object, e As EventArgs)
+        SectionExpander_Click(sender, e)
+    End Sub
 End Class

@@ -61,8 +61,11 @@ Public Class MainWindow
     Private Sub FormStart_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         SetupLog4Net("log4netConfig.xml")
         Log.Logger.Log(Nothing, Level.Verbose, "+++", Nothing)
-        Me.ShowInTaskbar = False 'Only to be sure windows recreates the taskbar-item
-        Me.ShowInTaskbar = True 'Update taskbar-item
+        ' Mono's Windows Forms raises Load again when the handle is recreated, so only Windows does this.
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+            Me.ShowInTaskbar = False 'Only to be sure windows recreates the taskbar-item
+            Me.ShowInTaskbar = True 'Update taskbar-item
+        End If
         NativeMethods.SetForegroundWindow(Me.Handle)
         While _configurationFileList.Count > 0
             _configurationFileList.RemoveAt(0)
@@ -598,6 +601,7 @@ bDone:
             StartDownload()
         ElseIf e.Key = "UpdateLng" Then
             Log.Logger.Log(Nothing, Level.Trace, "Key: " & e.Key, Nothing)
+            _utilities.MySettings("Language_German") = (_utilities.Lcid = 7)
             labInstVer.Text = _utilities.GetText("labInstVer")
             labActVer.Text = _utilities.GetText("labActVer")
             labelDelta.Text = _utilities.GetText("labelDelta")
@@ -639,7 +643,7 @@ bDone:
                         And _regElActfirstDwl.InstallationType = "Application" _
                         And _regElActfirstDwl.UninstallString <> "" _
                 Then
-                    If _regElActfirstDwl.InstallerType = RegElement.EnInstallerType.Msi Then
+                    If _regElActfirstDwl.InstallerType = RegElement.PackageType.Msi Then
                         If (InStr(_regElActfirstDwl.UninstallString.ToUpper, "MSIEXEC")) > 0 Then
                             InstallCtl.SetInfoText(_utilities.GetText("sIDDeInst") & " " & _regElActfirstDwl.Filename)
                             objProcess1.StartInfo.FileName = "MsiExec.exe"

@@ -207,4 +207,14 @@ Public Class RegElement
     Public Property RestartBlockArgument() As String = ""
 
 
+
+    ''' <summary>
+    ''' The value kept in the settings for a package taken into a download or install list: -1
+    ''' (selected again on the next start) while it is still to be done, 0 once it is the same as
+    ''' online, as CtlComponent stores a checked box as -1 and an unchecked one as 0.
+    ''' </summary>
+    Public Function EncodeCellDataForRegister() As Integer
+        Return -1 * Convert.ToInt32(Not (ComponentState = InstallationState.Same))
+    End Function
+
 End Class

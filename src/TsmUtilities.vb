@@ -315,6 +315,8 @@ Public Class TsmUtilities
 
         If _bufferedApplicationArchivePath<>"" Then Return _bufferedApplicationArchivePath
         Dim sCommonDocumentsPath As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments)
+        ' Mono has no common documents folder; one under the common application data stands in.
+        If sCommonDocumentsPath = "" Then sCommonDocumentsPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Documents")
         Dim cdi As New DirectoryInfo(sCommonDocumentsPath)
         Dim sRootPath As String = cdi.Parent.FullName
         If Not Directory.Exists(sRootPath & "\Brarivik") Then

@@ -29,6 +29,14 @@ Namespace My
             End
         End Sub
 
+        ''' <summary>
+        ''' Saves the settings and logs the end of the program.
+        ''' </summary>
+        Private Sub MyApplication_Shutdown(ByVal sender As Object, ByVal e As EventArgs)
+            _utilities.MySettings.XmlSerialize(_utilities.MyWizXml)
+            Logger.Debug("---")
+        End Sub
+
     End Class
 
 End Namespace

@@ -1,0 +1,118 @@
+' Tests of the program's jobs through its own classes.
+Imports Microsoft.Win32
+Imports System.IO.Compression
+
+<TestFixture>
+Public Class ProgramTests
+
+    Private _folder As String
+
+    <SetUp>
+    Public Sub CreateFolder()
+        _folder = Path.Combine(Path.GetTempPath(), "SolmeFenTests_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(_folder)
+    End Sub
+
+    <TearDown>
+    Public Sub DeleteFolder()
+        Directory.Delete(_folder, True)
+    End Sub
+
+    Private Class Receiver
+        Public WithEvents Writer As New ClsMsgWriter
+        Public Received As New List(Of String)
+        Private Sub Writer_EventMsg(sender As Object, e As EventArgsMessage) Handles Writer.EventMsg
+            Received.Add("Event:" & e.Key & ":" & e.StringValue1)
+        End Sub
+        Private Sub Writer_ActionMsg(sender As Object, e As EventArgsMessage) Handles Writer.ActionMsg
+            Received.Add("Action:" & e.Key)
+        End Sub
+    End Class
+
+    <Test>
+    Public Sub MessageSentByOneWriterReachesAnotherRegisteredWriterOnly()
+        Dim receiver As New Receiver
+        Dim sender As New ClsMsgWriter
+        sender.Send("Event", "UpdateLng", "", "")
+        receiver.Writer.Register()
+        sender.Send("Event", "pkg.zip", "True", "")
+        sender.Send(ClsMsgWriter.MessageArg.ActionType, "ButCan.Enable", "", "")
+        receiver.Writer.Unegister()
+        sender.Send("Event", "SCAN", "", "")
+        Assert.That(receiver.Received, [Is].EqualTo(New String() {"Event:pkg.zip:True", "Action:ButCan.Enable"}))
+    End Sub
+
+    <Test>
+    Public Sub IniFileIsReadWrittenAndSectionsDeleted()
+        Dim ini As New ClsIniFileWork With {.Path = Path.Combine(_folder, "c.ini")}
+        File.WriteAllText(ini.Path, "[main]" & vbLf & "url = 127.0.0.1:8000" & vbLf & "[Old]" & vbLf & "a=1" & vbLf)
+        Assert.That(ini.ReadValue("MAIN", "URL"), [Is].EqualTo("127.0.0.1:8000"))
+        Assert.That(ini.ReadValue("main", "missing", "dflt"), [Is].EqualTo("dflt"))
+        ini.WriteValue("main", "Local", "1")
+        ini.WriteValue("New", "b", "2")
+        ini.DeleteSection("Old")
+        ini.DeleteKey("main", "url")
+        Assert.That(ini.ReadValue("main", "Local"), [Is].EqualTo("1"))
+        Assert.That(ini.ReadValue("New", "b"), [Is].EqualTo("2"))
+        Assert.That(ini.ReadValue("Old", "a"), [Is].EqualTo(""))
+        Assert.That(ini.ReadValue("main", "url"), [Is].EqualTo(""))
+    End Sub
+
+    <Test>
+    Public Sub SettingsAndEncodedSelectionSurviveARoundTrip()
+        Dim settings As New ClsSettings
+        Dim pending As New RegElement With {.ComponentState = RegElement.InstallationState.FileNotLoaded}
+        Dim same As New RegElement With {.ComponentState = RegElement.InstallationState.Same}
+        settings("Language_German") = True
+        settings.ItemIntData("a.zip") = pending.EncodeCellDataForRegister()
+        settings.ItemIntData("b.zip") = same.EncodeCellDataForRegister()
+        Dim file As String = Path.Combine(_folder, "v\TS_Manager.xml")
+        settings.XmlSerialize(file)
+        Dim loaded As ClsSettings = ClsSettings.XmlDeserialize(file)
+        Assert.That(loaded("Language_German"), [Is].True)
+        Assert.That(loaded("Section Tools"), [Is].False)
+        Assert.That(loaded.ItemIntData("a.zip"), [Is].EqualTo(-1))
+        Assert.That(loaded.ItemIntData("b.zip"), [Is].EqualTo(0))
+        Assert.That(loaded.ItemIntData("ScrollbarPosition"), [Is].EqualTo(Integer.MinValue))
+    End Sub
+
+    <Test>
+    Public Sub ZipPackageIsUnpackedIntoTheFolder()
+        Dim zip As String = Path.Combine(_folder, "pkg.zip")
+        Using archive As ZipArchive = ZipFile.Open(zip, ZipArchiveMode.Create)
+            Using writer As New StreamWriter(archive.CreateEntry("pkg/setup.txt").Open())
+                writer.Write("setup")
+            End Using
+        End Using
+        Dim target As String = Path.Combine(_folder, "out")
+        Directory.CreateDirectory(target)
+        Call New Unzip(zip, target).UnzipNow()
+        Assert.That(File.ReadAllText(Path.Combine(target, "pkg", "setup.txt")), [Is].EqualTo("setup"))
+    End Sub
+
+    <Test>
+    Public Sub InstalledProductIsFoundByIdAndBySearch()
+        Dim keyName As String = "{SolmeFenTest-" & Guid.NewGuid().ToString("N") & "}"
+        Dim uninstall As String = "Software\Microsoft\Windows\CurrentVersion\Uninstall\" & keyName
+        Using key As RegistryKey = Registry.LocalMachine.CreateSubKey(uninstall)
+            key.SetValue("DisplayName", "SolmeFen Test Editor " & keyName)
+            key.SetValue("DisplayVersion", "2.1.0")
+            key.SetValue("InstallDate", "20261224")
+        End Using
+        Try
+            Dim checker As New ClsVersionChecker
+            Dim byId = checker.IfProductIsInstalled(keyName, "", ClsVersionChecker.EAppType.ApplicationById, "DisplayVersion", 2)
+            Dim bySearch = checker.IfProductIsInstalled("", "test editor " & keyName, ClsVersionChecker.EAppType.ApplicationBySearch, "DisplayVersion", 2)
+            Dim missing = checker.IfProductIsInstalled("{none}", "", ClsVersionChecker.EAppType.ApplicationById, "DisplayVersion", 2)
+            Assert.That(byId.Count, [Is].EqualTo(1))
+            Assert.That(byId(0).LocalVersion, [Is].EqualTo("2.1.0"))
+            Assert.That(byId(0).InstallationDate, [Is].EqualTo(20261224))
+            Assert.That(bySearch.Count, [Is].EqualTo(1))
+            Assert.That(bySearch(0).Key, [Is].EqualTo(keyName).IgnoreCase)
+            Assert.That(missing, [Is].Empty)
+        Finally
+            Registry.LocalMachine.DeleteSubKeyTree(uninstall)
+        End Try
+    End Sub
+
+End Class
