@@ -269,9 +269,9 @@ Public Class CtlSectionContainer
 
         If (newCtrl) Then
             ' Add to SectionControl within sectionList
+            newSectionControl.MyContainer = Me
             Me.Controls.Add(newSectionControl)
             _sectionList.Add(newSectionControl)
-            newSectionControl.MyContainer = Me
             ' A section's saved expand state is restored only after the initial scan has finished.
             If (_utilities.InitialScanFinished) Then
                 newSectionControl.RestoreExpandState()

@@ -783,6 +783,7 @@ bDone:
             _utilities.UrlOfControlTxt = System.Windows.Forms.Application.StartupPath & "\sw_updt"
             _utilities.SSlashBackSign = "\"
             _utilities.TsmIsRunningInLocalMode = True
+            If (Not Directory.Exists(_utilities.ConfigFilesPath)) Then _utilities.MkDirTsm(_utilities.ConfigFilesPath)
         Else
             ' http connection is used
             If (Not Directory.Exists(_utilities.ConfigFilesPath)) Then _utilities.MkDirTsm(_utilities.ConfigFilesPath)
