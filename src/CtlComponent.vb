@@ -1503,10 +1503,12 @@ Partial Public Class CtlComponent
 
     ''' <summary>
     ''' Restores the selection stored in the settings under the package file name: a negative
-    ''' value is selected, 0 is not, and nothing stored leaves the box as it is.
+    ''' value is selected, 0 is not, and nothing stored leaves the box as it is. The row takes the
+    ''' height of its closed or open state.
     ''' </summary>
     Public Sub RestoreComponentState()
         Log.Logger.Log(Nothing, log4net.Core.Level.Verbose, "+++", Nothing)
+        ResetComponentHeight()
         Dim stored As Integer = _utilities.MySettings.ItemIntData(_myElement.Filename)
         If stored <> Integer.MinValue And SelectCheckbox.Enabled Then
             _bchkBoxSelectNoEvent = True
