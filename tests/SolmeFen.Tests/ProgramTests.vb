@@ -115,4 +115,39 @@ Public Class ProgramTests
         End Try
     End Sub
 
+    <Test>
+    Public Sub InstalledProductIsFoundByUpgradeCodeAndByBundleUpgradeCode()
+        Dim uninstall As String = "Software\Microsoft\Windows\CurrentVersion\Uninstall\"
+        Dim upgradeCodes As String = "Software\Classes\Installer\UpgradeCodes\76543210BA98FEDC1032547698BADCFE"
+        Dim productKey As String = "{FEDCBA98-7654-3210-FEDC-BA9876543210}"
+        Dim bundleKey As String = "{SolmeFenBundle-" & Guid.NewGuid().ToString("N") & "}"
+        Dim bundleCode As String = "{" & Guid.NewGuid().ToString().ToUpper() & "}"
+        Using key As RegistryKey = Registry.LocalMachine.CreateSubKey(uninstall & productKey)
+            key.SetValue("DisplayVersion", "3.1.0")
+        End Using
+        Using key As RegistryKey = Registry.LocalMachine.CreateSubKey(upgradeCodes)
+            key.SetValue("89ABCDEF45670123EFCDAB8967452301", "")
+        End Using
+        Using key As RegistryKey = Registry.LocalMachine.CreateSubKey(uninstall & bundleKey)
+            key.SetValue("DisplayVersion", "1.4.0")
+            key.SetValue("BundleUpgradeCode", New String() {bundleCode})
+        End Using
+        Try
+            Dim checker As New ClsVersionChecker
+            Dim upgradeKey As String = TsmUtilities.TsmUtilitiesInstance.ConvertUuid("01234567-89AB-CDEF-0123-456789ABCDEF")
+            Dim byUpgrade = checker.IfProductIsInstalled(upgradeKey, "", ClsVersionChecker.EAppType.ApplicationByUpgradeCode, "DisplayVersion", 2)
+            Dim byBundle = checker.IfProductIsInstalled(bundleCode.ToLower(), "", ClsVersionChecker.EAppType.ApplicationByBundleUpgradeCode, "DisplayVersion", 2)
+            Assert.That(byUpgrade.Count, [Is].EqualTo(1))
+            Assert.That(byUpgrade(0).Key, [Is].EqualTo(productKey))
+            Assert.That(byUpgrade(0).LocalVersion, [Is].EqualTo("3.1.0"))
+            Assert.That(byBundle.Count, [Is].EqualTo(1))
+            Assert.That(byBundle(0).LocalVersion, [Is].EqualTo("1.4.0"))
+            Assert.That(byBundle(0).InstallerType, [Is].EqualTo(RegElement.PackageType.Bundle))
+        Finally
+            Registry.LocalMachine.DeleteSubKeyTree(uninstall & productKey)
+            Registry.LocalMachine.DeleteSubKeyTree(upgradeCodes)
+            Registry.LocalMachine.DeleteSubKeyTree(uninstall & bundleKey)
+        End Try
+    End Sub
+
 End Class
