@@ -150,6 +150,8 @@ Public Class MainWindow
 
     Private Sub Form_Start_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles MyBase.FormClosing
         ' with false here cross threading happens 
+        ' The closing that Application.Exit raises itself goes through.
+        If e.CloseReason = CloseReason.ApplicationExitCall Then Return
         e.Cancel = True
         CloseTsm()
     End Sub
