@@ -399,8 +399,8 @@ Public Class TsmUtilities
         Dim name As String
 
         For Each folder As String In directories
-            ' Name after the last backslash, used to mirror the subfolder under the destination.
-            name = folder.Substring(folder.LastIndexOf("\", StringComparison.Ordinal) + 1)
+            ' The subfolder's own name, used to mirror it under the destination.
+            name = Path.GetFileName(folder)
 
             Call OperationDirectory(operationMethod:=operationMethod,
                                     directorySource:=directorySource & "\" & name,
@@ -421,9 +421,8 @@ Public Class TsmUtilities
 
         For Each sourceFile As String In files
 
-            ' The substring keeps the leading backslash, so "C:\src\f.txt" lands at
-            ' directoryDestination & "\f.txt".
-            sFileDestination = directoryDestination & sourceFile.Substring(sourceFile.LastIndexOf("\", StringComparison.Ordinal))
+            ' "C:\src\f.txt" lands at directoryDestination & "\f.txt".
+            sFileDestination = directoryDestination & "\" & Path.GetFileName(sourceFile)
 
             ' With override True, existing targets are overwritten; otherwise they are skipped, so
             ' File.Copy is never asked to overwrite and cannot fail for that reason.
