@@ -150,4 +150,58 @@ Public Class ProgramTests
         End Try
     End Sub
 
+    <Test>
+    Public Sub ServedPackageIsDownloadedUnzippedInstalledAndThenFound()
+        Dim keyName As String = "{SolmeFenServed-" & Guid.NewGuid().ToString("N") & "}"
+        Dim setupStandIn As String = Path.Combine(TestContext.CurrentContext.TestDirectory, "..", "..", "..", "..", "..", "stubs", "Setup", "bin", "Debug", "net48", "Setup.exe")
+        Dim zip As String = Path.Combine(_folder, "served.zip")
+        Using archive As ZipArchive = ZipFile.Open(zip, ZipArchiveMode.Create)
+            archive.CreateEntryFromFile(setupStandIn, "Served/Setup.exe")
+            Using writer As New StreamWriter(archive.CreateEntry("Served/package.ini").Open())
+                writer.Write("[package]" & vbLf & "Key=" & keyName & vbLf & "DisplayName=Served Test" & vbLf & "DisplayVersion=4.2.0" & vbLf)
+            End Using
+        End Using
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port As Integer = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        Dim server As New Net.HttpListener
+        server.Prefixes.Add("http://127.0.0.1:" & port & "/")
+        server.Start()
+        Threading.Tasks.Task.Run(Sub()
+                                                   Dim context = server.GetContext()
+                                                   Dim bytes As Byte() = File.ReadAllBytes(zip)
+                                                   context.Response.ContentLength64 = bytes.Length
+                                                   context.Response.OutputStream.Write(bytes, 0, bytes.Length)
+                                                   context.Response.Close()
+                                               End Sub)
+        Dim finished As New Threading.ManualResetEvent(False)
+        Dim result As EventArgsFinishDownload = Nothing
+        Dim download As New ClsDownload
+        AddHandler download.Finish, Sub(sender, e)
+                                        result = e
+                                        finished.Set()
+                                    End Sub
+        Dim target As String = Path.Combine(_folder, "DWLTmp", "served.zip")
+        Directory.CreateDirectory(Path.GetDirectoryName(target))
+        download.DownloadFileAsync("127.0.0.1:" & port & "/tools/served.zip", target, True, False)
+        Assert.That(finished.WaitOne(30000), [Is].True)
+        server.Stop()
+        Assert.That(result.BoolValue, [Is].True)
+        Assert.That(File.Exists(target), [Is].False)
+        Dim setup As String = Path.Combine(_folder, "DWLTmp", "Served", "Setup.exe")
+        Dim uninstall As String = "Software\Microsoft\Windows\CurrentVersion\Uninstall\" & keyName
+        Try
+            Using process As Diagnostics.Process = Diagnostics.Process.Start(setup)
+                process.WaitForExit()
+                Assert.That(process.ExitCode, [Is].EqualTo(0))
+            End Using
+            Dim found = New ClsVersionChecker().IfProductIsInstalled(keyName, "", ClsVersionChecker.EAppType.ApplicationById, "DisplayVersion", 2)
+            Assert.That(found.Count, [Is].EqualTo(1))
+            Assert.That(found(0).LocalVersion, [Is].EqualTo("4.2.0"))
+        Finally
+            Registry.LocalMachine.DeleteSubKeyTree(uninstall, False)
+        End Try
+    End Sub
+
 End Class
