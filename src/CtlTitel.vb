@@ -25,9 +25,8 @@ Public Class CtlTitel
     Private Sub BrarivikLogo_Click(sender As Object, e As EventArgs) Handles BrarivikLogo.Click
 
 
-        ' Starting a URL works here because .NET Framework's Process.Start uses shell execution by
-        ' default.
-        System.Diagnostics.Process.Start("https://www.vendor.example")
+        ' Explorer opens the URL in the default browser; Mono's shell execution finds no opener.
+        System.Diagnostics.Process.Start("explorer", "https://www.vendor.example")
 
 
     End Sub

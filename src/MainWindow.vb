@@ -480,7 +480,7 @@ bDone:
         Log.Debug("ID:" & e.StringValue)
         Select Case e.StringValue
             Case "HELP"
-                System.Diagnostics.Process.Start(System.Windows.Forms.Application.StartupPath & "\" & _utilities.GetText("HelpName"))
+                System.Diagnostics.Process.Start("explorer", System.Windows.Forms.Application.StartupPath & "\" & _utilities.GetText("HelpName"))
             Case "RELEASENOTES"
                 Dim rln As New ReleaseNotes
                 rln.ShowDialog()
@@ -549,9 +549,9 @@ bDone:
         ' (105, 9) - (235, 27) 
         If ((mArgs.X >= 105) And (mArgs.X <= 235) And (mArgs.Y >= 9) And (mArgs.Y <= 27)) Then
             If _utilities.Lcid = 7 Then '&H7 Then 'is German
-                Process.Start(_configIniFileWork.ReadValue("main", "support_7", "http://www.brarivik.com"))
+                Process.Start("explorer", _configIniFileWork.ReadValue("main", "support_7", "http://www.brarivik.com"))
             ElseIf _utilities.Lcid = 9 Then '&H9 Then 'is default to English
-                Process.Start(_configIniFileWork.ReadValue("main", "support_9", "http://www.brarivik.com"))
+                Process.Start("explorer", _configIniFileWork.ReadValue("main", "support_9", "http://www.brarivik.com"))
             End If
         End If
     End Sub
@@ -1028,7 +1028,7 @@ bDone:
                             If objProcess2.ExitCode = 0 Then
                                 If DialogResult.Yes = MessageBoxEx.Show(Me, String.Format(_utilities.GetText("MSGSaveSetupFiles"), SectionContainer.GetComponentTitle(_regElActfirstDwl.Filename)), MessageBoxButtons.YesNo, MessageBoxIcon.Question) Then
                                     'copy setup files to archive path
-                                    Dim sRegKey2 = _utilities.GetApplicationArchivePath & _regElActfirstDwl.ServerComponentUrl.Replace("/", "\").Replace("TSM", "")
+                                    Dim sRegKey2 = _utilities.GetApplicationArchivePath & "\" & _regElActfirstDwl.ServerComponentUrl.Replace("/", "\").Replace("TSM", "")
                                     sRegKey2 = sRegKey2 + Mid(_regElActfirstDwl.Filename, 1, _regElActfirstDwl.Filename.Length - 4)
                                     sRegKey2 = sRegKey2 + "\" & _regElActfirstDwl.OnlineVersion & "\"
                                     _utilities.CopyDirectory(_utilities.ApplicationDataPath + "\DWLTmp\" & sRegKey & "\", sRegKey2, True)
