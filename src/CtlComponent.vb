@@ -127,7 +127,9 @@ Partial Public Class CtlComponent
     Private _mouseInControlCounter As Integer = 0
 
     ' Draw/Rotate Options
-    Private ReadOnly _image As Image = New Bitmap(My.Resources.Spinner)
+    ' The resource itself, not a copy: libgdiplus gives a copied Bitmap no resolution, and
+    ' RotateBitmap hands the resolution on to SetResolution.
+    Private ReadOnly _image As Image = My.Resources.Spinner
     ''' <summary>
     ''' Spinner rotation in degrees; it steps by 4 and wraps, so it runs 0, 4, and so on up to 356,
     ''' then back to 0.
@@ -461,7 +463,7 @@ Partial Public Class CtlComponent
                 s = s & Path.GetFileNameWithoutExtension(_myElement.Filename)
             End If
             s = s & "\" & _myElement.LocalVersion
-            System.Diagnostics.Process.Start("explorer", _utilities.GetApplicationArchivePath() & "\" & Replace(Replace(s, "/", "\"), "TSM\", ""))
+            System.Diagnostics.Process.Start("explorer", """" & _utilities.GetApplicationArchivePath() & "\" & Replace(Replace(s, "/", "\"), "TSM\", "") & """")
 
         ElseIf _myElement.ComponentState = RegElement.InstallationState.FileUnzippedButNotInstalled And Not _utilities.InstallationIsRunning Then
             ' Ignored while another installation is running; the element itself is sent so the
@@ -474,7 +476,7 @@ Partial Public Class CtlComponent
             s = _myElement.ServerComponentUrl.Replace("/", "\")
             s = s & _myElement.OnlineVersion
             s = s & "\" & Path.GetFileNameWithoutExtension(_myElement.Filename)
-            System.Diagnostics.Process.Start("explorer", _utilities.ApplicationDataPath & "\DWLTmp\" & s)
+            System.Diagnostics.Process.Start("explorer", """" & _utilities.ApplicationDataPath & "\DWLTmp\" & s & """")
 
         ElseIf (_myElement.InstallationType <> "DeviceDescription" And _myElement.ComponentState < 4) _
             Or (_myElement.ComponentState = RegElement.InstallationState.FileNotLoaded And _myElement.LocalVersion = _myElement.OnlineVersion) Then

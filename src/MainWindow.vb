@@ -480,7 +480,7 @@ bDone:
         Log.Debug("ID:" & e.StringValue)
         Select Case e.StringValue
             Case "HELP"
-                System.Diagnostics.Process.Start("explorer", System.Windows.Forms.Application.StartupPath & "\" & _utilities.GetText("HelpName"))
+                System.Diagnostics.Process.Start("explorer", """" & System.Windows.Forms.Application.StartupPath & "\" & _utilities.GetText("HelpName") & """")
             Case "RELEASENOTES"
                 Dim rln As New ReleaseNotes
                 rln.ShowDialog()
@@ -507,7 +507,7 @@ bDone:
                     Log.Debug("utilities.globalAbortActive is already True. Abort will not be restarted.")
                 End If
             Case "FOLDER"
-                System.Diagnostics.Process.Start("explorer", _utilities.GetApplicationArchivePath)
+                System.Diagnostics.Process.Start("explorer", """" & _utilities.GetApplicationArchivePath & """")
             Case "END"
                 CloseTsm()
             Case "SCAN"
