@@ -549,7 +549,7 @@ Partial Public Class CtlComponent
         Dim toDispose As Image = ActualStatusSymbol.Image
         _angle += 4
         _angle = _angle Mod 360
-        ' Always rotates the untouched _image copy by the absolute angle, rather than rotating the
+        ' Always rotates the untouched _image by the absolute angle, rather than rotating the
         ' last frame again.
         ActualStatusSymbol.Image = RotateBitmap(_image, _angle)
         If Not IsNothing(toDispose) Then toDispose.Dispose()

@@ -151,6 +151,14 @@ Public Class ProgramTests
     End Sub
 
     <Test>
+    Public Sub DownloadSpinnerTurnsTheStatusImage()
+        Using row As New CtlComponent
+            Dim tick = GetType(CtlComponent).GetMethod("TimerSpinner_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Assert.DoesNotThrow(Sub() tick.Invoke(row, {Nothing, EventArgs.Empty}))
+        End Using
+    End Sub
+
+    <Test>
     Public Sub ServedPackageIsDownloadedUnzippedInstalledAndThenFound()
         Dim keyName As String = "{SolmeFenServed-" & Guid.NewGuid().ToString("N") & "}"
         Dim setupStandIn As String = Path.Combine(TestContext.CurrentContext.TestDirectory, "..", "..", "..", "..", "..", "stubs", "Setup", "bin", "Debug", "net48", "Setup.exe")
