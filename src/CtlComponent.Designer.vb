@@ -305,9 +305,9 @@ Partial Class CtlComponent
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.Color.White
+        Me.Controls.Add(Me.TableLayoutPanel_Right)
         Me.Controls.Add(Me.TableLayoutPanel_Left)
         Me.Controls.Add(Me.CtlVersionHistory)
-        Me.Controls.Add(Me.TableLayoutPanel_Right)
         Me.DoubleBuffered = True
         Me.Name = "CtlComponent"
         Me.Size = New System.Drawing.Size(830, 495)

@@ -53,6 +53,8 @@ Public Class MainWindow
 
         ' This call is required by the designer.
         InitializeComponent()
+        ' Mono does not scale the container (own AutoScaleMode) after its designed size is set: give it the frame's scaled bounds
+        SectionContainer.Bounds = panBorder.Bounds
         ' starting with a standard , well known GUI look/function
         SetStyle(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.DoubleBuffer, True)
         UpdateStyles()

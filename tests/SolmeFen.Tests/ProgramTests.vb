@@ -159,6 +159,13 @@ Public Class ProgramTests
     End Sub
 
     <Test>
+    Public Sub ListKeepsTheScaledBoundsOfItsFrameSoRowsStandUnderTheHeaders()
+        Using window As New MainWindow
+            Assert.That(window.Controls.Find("SectionContainer", True)(0).Bounds, [Is].EqualTo(window.Controls.Find("panBorder", True)(0).Bounds))
+        End Using
+    End Sub
+
+    <Test>
     Public Sub ServedPackageIsDownloadedUnzippedInstalledAndThenFound()
         Dim keyName As String = "{SolmeFenServed-" & Guid.NewGuid().ToString("N") & "}"
         Dim setupStandIn As String = Path.Combine(TestContext.CurrentContext.TestDirectory, "..", "..", "..", "..", "..", "stubs", "Setup", "bin", "Debug", "net48", "Setup.exe")
