@@ -383,16 +383,16 @@ Public Class ClsDownload
 
             Catch ex As ThreadAbortException
                 Log.Warn("Thread aborted: " & ex.ToString())
+            Finally
+                myFileStream.Flush()
+                myFileStream.Close()
+                myFileStream.Dispose()
+                myBoReader.Close()
+                myBoReader.Dispose()
+                myDnStream.Close()
+                myDnStream.Dispose()
+                myWebResponse.Close()
             End Try
-
-            myFileStream.Flush()
-            myFileStream.Close()
-            myFileStream.Dispose()
-            myBoReader.Close()
-            myBoReader.Dispose()
-            myDnStream.Close()
-            myDnStream.Dispose()
-            myWebResponse.Close()
             Log.Debug("Erfolgreich geladen: " & _destination)
 
             Dim newex As New Exception
@@ -442,9 +442,9 @@ Public Class ClsDownload
             If UCase(Right(_destination, 3)) = "ZIP" Then
                 mySs = New Unzip(_destination, Path.GetDirectoryName(_destination) & "\")
                 mySs.UnzipNow()
+                _utilities.KillTsm(_destination)
             End If
 
-            _utilities.KillTsm(_destination)
             RaiseEvent UnZip(Me, New EventArgsInteger(100))
 
             Dim ex As New Exception

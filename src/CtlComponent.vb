@@ -199,17 +199,17 @@ Partial Public Class CtlComponent
     ''' <summary>
     ''' While the row is open, caps the info label width so its text wraps; a MaximumSize height of
     ''' 0 leaves the height unlimited, so the label grows downward. For example, a left panel 422
-    ''' wide at factor 1 gives (422 - 10 - 20) = 392. The label is then moved to its scaled X and a
-    ''' scaled 45 Y and stretched to the panel width.
+    ''' wide at factor 1 gives 422 - (10 + 20) = 392; the panel width is already scaled, only the
+    ''' margins are. The label keeps its X, is moved to a scaled 45 Y and stretched to the panel width.
     ''' </summary>
     Private Sub CtlComponent_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
 
         Log.Logger.Log(Nothing, log4net.Core.Level.Trace, "+++", Nothing)
         If Not _componentIsClosed Then
-            Dim iWidthLabelInfo = Convert.ToInt32((TableLayoutPanel_Left.Width - 10 - 20) * _utilities.DpiScalingFactor)
+            Dim iWidthLabelInfo = Convert.ToInt32(TableLayoutPanel_Left.Width - (10 + 20) * _utilities.DpiScalingFactor)
 
             InformationLabel.MaximumSize = New Size(iWidthLabelInfo, 0)
-            Dim iLocationIy As Integer = Convert.ToInt32(InformationLabel.Location.X * _utilities.DpiScalingFactor)
+            Dim iLocationIy As Integer = InformationLabel.Location.X
             Dim iLocationIx As Integer = Convert.ToInt32(45 * _utilities.DpiScalingFactor)
             InformationLabel.Location = New Point(iLocationIy, iLocationIx)
             InformationLabel.Size = New Size(TableLayoutPanel_Left.Width, InformationLabel.Height)
@@ -341,14 +341,13 @@ Partial Public Class CtlComponent
     End Sub
 
     ''' <summary>
-    ''' When the version history changes size in an open row, the row height becomes the closed
-    ''' height plus the history plus the info label. This sum has no extra spacing terms, unlike
-    ''' ResetComponentHeight.
+    ''' When the version history changes size in an open row, ResetComponentHeight computes the
+    ''' row height again.
     ''' </summary>
     Private Sub CtlVersionHistory_Size_Changed() Handles CtlVersionHistory.Size_Changed
         Log.Logger.Log(Nothing, log4net.Core.Level.Verbose, "+++", Nothing)
         If Not _componentIsClosed Then
-            Me.Height = _closedComponentHeight + CtlVersionHistory.Height + InformationLabel.Height
+            ResetComponentHeight()
             If Not IsNothing(MyContainer) Then
                 MyContainer.SectionExpand()
             End If
@@ -841,8 +840,6 @@ Partial Public Class CtlComponent
         Else
             _myElement.FileSizeInByte = CLng(sizeText)
         End If
-        _myElement.PostDowloadMessage7 = givenVersionFile.ReadValue(_msVersion, "PostDowloadMessage_7")
-        _myElement.PostDowloadMessage9 = givenVersionFile.ReadValue(_msVersion, "PostDowloadMessage_9")
 
 
         labelInstalledVersion.Text = ""
@@ -964,6 +961,8 @@ Partial Public Class CtlComponent
         Else
             _myElement.FileSizeInByte = CLng(sizeText)
         End If
+        _myElement.PostDowloadMessage7 = givenVersionFile.ReadValue(_msVersion, "PostDowloadMessage_7")
+        _myElement.PostDowloadMessage9 = givenVersionFile.ReadValue(_msVersion, "PostDowloadMessage_9")
         ' A leading backslash is removed so that the paths built in ActualStatusSymbol_Click do
         ' not get a doubled separator.
         _myElement.Destination = givenVersionFile.ReadValue("install", "Destination")

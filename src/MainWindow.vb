@@ -700,7 +700,7 @@ bDone:
 #Region "Sub procedures"
     Private Sub StartAsAdmin()
         Log.Logger.Log(Nothing, Level.Verbose, "+++", Nothing)
-        If Environment.OSVersion.Version.Major = 6 Then ' Running Windows Vista or higher (ProductVersion=6.x)
+        If Environment.OSVersion.Version.Major >= 6 Then ' Running Windows Vista or higher (ProductVersion=6.x)
             Dim startInfo As New ProcessStartInfo() With {
                 .FileName = Application.StartupPath & "\" & Application.ProductName
             }
@@ -908,9 +908,11 @@ bDone:
                     Exit Function
                     'Exit Function until Download is finished and restart StartDownload Method
                 Else
-                    'Just copy files no unzipping
+                    'No download: unzip the archive already in the cache
                     _retryCounter = 0
-                    _downloadControl.DownloadFileAsync(_regElActfirstDwl.ServerBaseUrl + _utilities.SSlashBackSign + _regElActfirstDwl.ServerComponentUrl + _regElActfirstDwl.Filename, _utilities.ApplicationDataPath & "\DWLTmp\" & _regElActfirstDwl.GetFileComponentUrl() & _regElActfirstDwl.Filename, True, False, False)
+                    _downloadControl.DownloadFileAsync(_regElActfirstDwl.ServerBaseUrl + _utilities.SSlashBackSign + _regElActfirstDwl.ServerComponentUrl + _regElActfirstDwl.Filename, _utilities.ApplicationDataPath & "\DWLTmp\" & _regElActfirstDwl.GetFileComponentUrl() & _regElActfirstDwl.OnlineVersion & "\" & _regElActfirstDwl.Filename, True, True, False)
+                    StartDownload = True
+                    Exit Function
                 End If
 
 
@@ -1016,6 +1018,8 @@ bDone:
                             If _regElActfirstDwl.RestartBlockArgument.Length > 0 Then
                                 objProcess2.StartInfo.Arguments = _regElActfirstDwl.RestartBlockArgument
                                 bInstallerRestartsComputer = True
+                            Else
+                                objProcess2.StartInfo.Arguments = ""
                             End If
                             objProcess2.StartInfo.FileName = _utilities.ApplicationDataPath + "\DWLTmp\" & sRegKey & "\" & _regElActfirstDwl.SetupName
                             _utilities.AskBeforeClosingTsm = True
@@ -1027,7 +1031,7 @@ bDone:
                                     Exit Do
                                 End If
                             Loop
-                            If objProcess2.ExitCode = 0 Then
+                            If objProcess2.HasExited AndAlso objProcess2.ExitCode = 0 Then
                                 If DialogResult.Yes = MessageBoxEx.Show(Me, String.Format(_utilities.GetText("MSGSaveSetupFiles"), SectionContainer.GetComponentTitle(_regElActfirstDwl.Filename)), MessageBoxButtons.YesNo, MessageBoxIcon.Question) Then
                                     'copy setup files to archive path
                                     Dim sRegKey2 = _utilities.GetApplicationArchivePath & "\" & _regElActfirstDwl.ServerComponentUrl.Replace("/", "\").Replace("TSM", "")
@@ -1117,9 +1121,9 @@ bDone:
     End Function
 
     Private Sub CloseTsm()
-        _downloadControl.Abort()
         If _utilities.AskBeforeClosingTsm Then
             If MessageBoxEx.Show(Me, _utilities.GetText("NotAllActionsFinished"), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+                _downloadControl.Abort()
                 _utilities.GlobalAbortActive = True
                 WriteJobsFile()
                 Log.Info("Closing TSM now")

@@ -1,8 +1,7 @@
 ' Shows standard Windows Forms message boxes and moves each one using a hook installed just before
 ' it opens. A Show overload that takes a caption stores the owner in shared state, and Initialize
 ' installs a WH_CALLWNDPROCRET hook on the calling thread. MessageBox.Show then runs, and
-' MessageBoxProc watches the messages it returns. On the first message whose number matches
-' HcbtActivate, it moves that window with MoveMssageBox, brings it forward and removes the hook.
+' MessageBoxProc watches the messages it returns. On the first WM_INITDIALOG, it moves that window with MoveMssageBox, brings it forward and removes the hook.
 ' Because the hook handle and the owner are shared fields, only one such box can be pending at a
 ' time.
 Imports System.Runtime.InteropServices
@@ -25,6 +24,14 @@ Public NotInheritable Class MessageBoxEx
     ''' before Initialize.
     ''' </summary>
     Private Shared _owner As Form
+    ''' <summary>
+    ''' The message a dialog box receives before it is shown; the hook waits for it.
+    ''' </summary>
+    Private Const WM_INITDIALOG As Integer = &H110
+    ''' <summary>
+    ''' Keeps the hook's delegate alive while native code holds it.
+    ''' </summary>
+    Private Shared ReadOnly _hookProc As HookProc = AddressOf MessageBoxProc
 
 #End Region ' Constants
 
@@ -53,7 +60,7 @@ Public NotInheritable Class MessageBoxEx
 #Region "Enums"
     
     ''' <summary>
-    ''' Only HcbtActivate is used, as the message number MessageBoxProc waits for.
+    ''' CBT hook codes; MessageBoxProc waits for WM_INITDIALOG, not for one of these.
     ''' </summary>
     Enum CbtHookAction As UInteger
         HcbtMovesize = &H0
@@ -191,9 +198,8 @@ Public NotInheritable Class MessageBoxEx
             ' installed with.
             Dim nextHook As IntPtr = _hook
 
-            ' The returned message number is compared with 5, and the first match triggers the
-            ' move and ends the hook.
-            If cwp.message = CInt(CbtHookAction.HcbtActivate) Then
+            ' The first WM_INITDIALOG triggers the move and ends the hook.
+            If cwp.message = WM_INITDIALOG Then
                 ' Failures are swallowed so the hook is still removed. For example, an owner of
                 ' Nothing makes MoveMssageBox throw, and the box keeps its default position.
                 Try
@@ -239,10 +245,9 @@ Public NotInheritable Class MessageBoxEx
             ' Centre of the owner minus half the box: owner left 100, right 700 and a box 300 wide
             ' give 100 + 300 - 150 = 250.
             childLeft = ParentRect.Left + CInt((ParentRect.Width - ParentRect.X) / 2) - width
-            ' The left test subtracts half the box again, so the box snaps to the working-area
-            ' left once childLeft is within half a box of it. With a working area from 0 to 1920,
-            ' the 250 above passes both tests and stays.
-            If (childLeft - width) < parentScreen.WorkingArea.Left Then
+            ' A box past the working area's left or right edge is moved to that edge. With a
+            ' working area from 0 to 1920, the 250 above passes both tests and stays.
+            If childLeft < parentScreen.WorkingArea.Left Then
                 childLeft = parentScreen.WorkingArea.Left
             ElseIf (childLeft + (width * 2)) > parentScreen.WorkingArea.Right Then
                 childLeft = parentScreen.WorkingArea.Right - childWidth
@@ -251,7 +256,7 @@ Public NotInheritable Class MessageBoxEx
             Dim height As Integer = CInt(childHeight / 2)
             ' Same centring and clamping vertically, using the top and bottom edges.
             childTop = ParentRect.Top + CInt((ParentRect.Height - ParentRect.Y) / 2) - height
-            If (childTop - height) < parentScreen.WorkingArea.Top Then
+            If childTop < parentScreen.WorkingArea.Top Then
                 childTop = parentScreen.WorkingArea.Top
             ElseIf (childTop + (height * 2)) > parentScreen.WorkingArea.Bottom Then
                 childTop = parentScreen.WorkingArea.Bottom - childHeight
@@ -271,7 +276,7 @@ Public NotInheritable Class MessageBoxEx
 
         ' A zero module handle with the current thread's id installs a thread-local hook, so only
         ' windows on this UI thread are seen.
-        _hook = SetWindowsHookEx(WH_CALLWNDPROCRET, AddressOf MessageBoxProc, IntPtr.Zero, GetCurrentThreadId())
+        _hook = SetWindowsHookEx(WH_CALLWNDPROCRET, _hookProc, IntPtr.Zero, GetCurrentThreadId())
     End Sub
 #End Region ' Methodes
 

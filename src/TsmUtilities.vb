@@ -236,6 +236,7 @@ Public Class TsmUtilities
         Using form As New Form()
             Dim g As Graphics = form.CreateGraphics()
             _DpiScalingFactor = CType(g.DpiX / 96, Double)
+            g.Dispose()
         End Using
 
         Log.Debug("dpiScalingFactor = " & DpiScalingFactor.ToString())
@@ -615,8 +616,9 @@ Public Class TsmUtilities
     ''' <summary>
     ''' Compares sNew against sCurrent part by part after splitting on dots; Greater means sNew is
     ''' higher. Each part is read with Val, so "10" beats "9" numerically and a non-numeric part
-    ''' counts as 0. Strings with different part counts return Greater before any part is compared,
-    ''' so "1.2" against "1.2.0" is Greater. For current "1.4.2", new "1.4.10" gives Greater at the
+    ''' counts as 0. Strings with different part counts are compared over the parts both have; if
+    ''' these are equal, the one with more parts is higher, so new "1.2" against current "1.2.0" is
+    ''' Smaller. For current "1.4.2", new "1.4.10" gives Greater at the
     ''' third part, while new "1.3.9" gives Smaller at the second.
     ''' </summary>
     Public Function IsNewVersion(ByVal sCurrent As String, ByVal sNew As String) As CheckVersion
@@ -626,11 +628,10 @@ Public Class TsmUtilities
         If Trim(sCurrent) = "" Or Trim(sNew) = "" Then Return CheckVersion.ErrorInCheck 'corrupt
         Dim sOldVersion() As String = Split(sCurrent, ".")
         Dim sNewVersion() As String = Split(sNew, ".")
-        If sOldVersion.Length <> sNewVersion.Length Then Return CheckVersion.Greater
         iUBound = UBound(sOldVersion)
         If UBound(sNewVersion) <> iUBound Then
-            If UBound(sOldVersion) > UBound(sNewVersion) Then iUBound = UBound(sOldVersion)
-            If UBound(sOldVersion) < UBound(sNewVersion) Then iUBound = UBound(sNewVersion)
+            If UBound(sOldVersion) > UBound(sNewVersion) Then iUBound = UBound(sNewVersion)
+            If UBound(sOldVersion) < UBound(sNewVersion) Then iUBound = UBound(sOldVersion)
         End If
 
         ' Start compare from left to right

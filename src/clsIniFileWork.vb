@@ -43,9 +43,8 @@ Public Class ClsIniFileWork
         sMainVersion = ReadValue("Main", "Version", "")
 
         givenRegElement.OnlineVersion = ReadValue(sMainVersion, "Version", "")
-        ' A missing Date key yields an empty string, which Convert.ToInt32 rejects with a
-        ' FormatException.
-        givenRegElement.FileDate = Convert.ToInt32(ReadValue(sMainVersion, "Date", ""))
+        ' The date "24.12.2026" becomes 20261224; a missing Date key gives 0.
+        givenRegElement.FileDate = Convert.ToInt32(TsmUtilities.TsmUtilitiesInstance.ConvertDateFormFileToLong(ReadValue(sMainVersion, "Date", "")))
         givenRegElement.Filename = ReadValue(sMainVersion, "File", "")
     End Sub
     ''' <summary>
