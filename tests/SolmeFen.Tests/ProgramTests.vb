@@ -56,6 +56,17 @@ Public Class ProgramTests
         Assert.That(ini.ReadValue("New", "b"), [Is].EqualTo("2"))
         Assert.That(ini.ReadValue("Old", "a"), [Is].EqualTo(""))
         Assert.That(ini.ReadValue("main", "url"), [Is].EqualTo(""))
+        File.WriteAllText(ini.Path, "[Main]" & vbLf & "Version=2.1" & vbLf & "[2.1]" & vbLf & "Version=2.1.0" & vbLf)
+        Dim element As New RegElement
+        ini.GetVersionInfo(element)
+        Assert.That(element.OnlineVersion, [Is].EqualTo("2.1.0"))
+        Assert.That(element.FileDate, [Is].EqualTo(0))
+    End Sub
+
+    <Test>
+    Public Sub OlderVersionWithFewerPartsIsNoUpdate()
+        Assert.That(TsmUtilities.TsmUtilitiesInstance.IsNewVersion("1.2.3", "1.1"), [Is].EqualTo(TsmUtilities.CheckVersion.Smaller))
+        Assert.That(TsmUtilities.TsmUtilitiesInstance.IsNewVersion("1.2", "1.2.1"), [Is].EqualTo(TsmUtilities.CheckVersion.Greater))
     End Sub
 
     <Test>
@@ -110,6 +121,11 @@ Public Class ProgramTests
             Assert.That(bySearch.Count, [Is].EqualTo(1))
             Assert.That(bySearch(0).Key, [Is].EqualTo(keyName).IgnoreCase)
             Assert.That(missing, [Is].Empty)
+            Using row As New CtlComponent
+                row.Init(WriteComponentFile("AppId=" & keyName, "PostDowloadMessage_9=Restart"), "tools/")
+                Assert.That(row.GetComp().LocalVersion, [Is].EqualTo("2.1.0"))
+                Assert.That(row.GetComp().PostDowloadMessage9, [Is].EqualTo("Restart"))
+            End Using
         Finally
             Registry.LocalMachine.DeleteSubKeyTree(uninstall)
         End Try
@@ -150,6 +166,25 @@ Public Class ProgramTests
         End Try
     End Sub
 
+    Private Function WriteComponentFile(installLine As String, versionLine As String) As ClsIniFileWork
+        Dim ini As New ClsIniFileWork With {.Path = Path.Combine(_folder, "row.txt")}
+        File.WriteAllText(ini.Path, "[Main]" & vbLf & "title_9=Row" & vbLf & "Version=2.2.0" & vbLf & "[install]" & vbLf & installLine & vbLf & "Type=Application" & vbLf & "VersionField=DisplayVersion" & vbLf &
+                          "[2.2.0]" & vbLf & "Date=24.12.2026" & vbLf & "Version=2.2.0" & vbLf & "Size=100" & vbLf & "File=Row.zip" & vbLf & "Run=Setup.exe" & vbLf & versionLine & vbLf)
+        Return ini
+    End Function
+
+    <Test>
+    Public Sub OpenRowKeepsItsHeightWhenTheHiddenHistoryGrows()
+        Using row As New CtlComponent
+            row.Init(WriteComponentFile("AppId={none}", "[2.1.0]" & vbLf & "Version=2.1.0"), "tools/")
+            row.ShowComponent()
+            Dim opened As Integer = row.Height
+            File.AppendAllText(Path.Combine(_folder, "row.txt"), "[2.0.0]" & vbLf & "Version=2.0.0" & vbLf)
+            row.VersionHistoryControl.SetIni(Path.Combine(_folder, "row.txt"))
+            Assert.That(row.Height, [Is].EqualTo(opened))
+        End Using
+    End Sub
+
     <Test>
     Public Sub DownloadSpinnerTurnsTheStatusImage()
         Using row As New CtlComponent
@@ -163,6 +198,39 @@ Public Class ProgramTests
         Using window As New MainWindow
             Assert.That(window.Controls.Find("SectionContainer", True)(0).Bounds, [Is].EqualTo(window.Controls.Find("panBorder", True)(0).Bounds))
         End Using
+    End Sub
+
+    <Test>
+    Public Sub ServedConfigFileLandsInItsTempFileWhichABrokenTransferReleases()
+        Dim server As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        server.Start()
+        Dim port As Integer = CType(server.LocalEndpoint, Net.IPEndPoint).Port
+        Threading.Tasks.Task.Run(Sub()
+                                     For Each body As String In {"4" & vbCrLf & "[a]" & vbLf & vbCrLf & "0" & vbCrLf & vbCrLf, "4" & vbCrLf & "[a]" & vbLf & vbCrLf & "broken" & vbCrLf}
+                                         Using client As Net.Sockets.TcpClient = server.AcceptTcpClient()
+                                             client.GetStream().Read(New Byte(4095) {}, 0, 4096)
+                                             Dim answer As Byte() = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Connection: close" & vbCrLf & "Transfer-Encoding: chunked" & vbCrLf & vbCrLf & body)
+                                             client.GetStream().Write(answer, 0, answer.Length)
+                                         End Using
+                                     Next
+                                 End Sub)
+        Dim target As String = Path.Combine(_folder, "control.txt")
+        For Each complete As Boolean In {True, False}
+            Dim finished As New Threading.ManualResetEvent(False)
+            Dim result As EventArgsFinishDownload = Nothing
+            Dim download As New ClsDownload
+            AddHandler download.Finish, Sub(sender, e)
+                                            result = e
+                                            finished.Set()
+                                        End Sub
+            download.DownloadFileAsync("127.0.0.1:" & port & "/control.txt", target, False, False, True)
+            Assert.That(finished.WaitOne(30000), [Is].True)
+            Assert.That(result.BoolValue, [Is].EqualTo(complete))
+            Using tmp As FileStream = File.Open(target & ".tmp", FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+                If complete Then Assert.That(tmp.Length, [Is].EqualTo(4))
+            End Using
+        Next
+        server.Stop()
     End Sub
 
     <Test>
@@ -184,11 +252,13 @@ Public Class ProgramTests
         server.Prefixes.Add("http://127.0.0.1:" & port & "/")
         server.Start()
         Threading.Tasks.Task.Run(Sub()
-                                                   Dim context = server.GetContext()
-                                                   Dim bytes As Byte() = File.ReadAllBytes(zip)
-                                                   context.Response.ContentLength64 = bytes.Length
-                                                   context.Response.OutputStream.Write(bytes, 0, bytes.Length)
-                                                   context.Response.Close()
+                                                   For Each served As String In {zip, setupStandIn}
+                                                       Dim context = server.GetContext()
+                                                       Dim bytes As Byte() = File.ReadAllBytes(served)
+                                                       context.Response.ContentLength64 = bytes.Length
+                                                       context.Response.OutputStream.Write(bytes, 0, bytes.Length)
+                                                       context.Response.Close()
+                                                   Next
                                                End Sub)
         Dim finished As New Threading.ManualResetEvent(False)
         Dim result As EventArgsFinishDownload = Nothing
@@ -201,9 +271,13 @@ Public Class ProgramTests
         Directory.CreateDirectory(Path.GetDirectoryName(target))
         download.DownloadFileAsync("127.0.0.1:" & port & "/tools/served.zip", target, True, False)
         Assert.That(finished.WaitOne(30000), [Is].True)
-        server.Stop()
         Assert.That(result.BoolValue, [Is].True)
         Assert.That(File.Exists(target), [Is].False)
+        finished.Reset()
+        download.DownloadFileAsync("127.0.0.1:" & port & "/tools/Setup.exe", Path.Combine(_folder, "DWLTmp", "Setup.exe"), True, False)
+        Assert.That(finished.WaitOne(30000), [Is].True)
+        server.Stop()
+        Assert.That(File.Exists(Path.Combine(_folder, "DWLTmp", "Setup.exe")), [Is].True)
         Dim setup As String = Path.Combine(_folder, "DWLTmp", "Served", "Setup.exe")
         Dim uninstall As String = "Software\Microsoft\Windows\CurrentVersion\Uninstall\" & keyName
         Try
