@@ -700,7 +700,7 @@ bDone:
 #Region "Sub procedures"
     Private Sub StartAsAdmin()
         Log.Logger.Log(Nothing, Level.Verbose, "+++", Nothing)
-        If Environment.OSVersion.Version.Major >= 6 Then ' Running Windows Vista or higher (ProductVersion=6.x)
+        If Environment.OSVersion.Version.Major >= 6 Then ' Running Windows Vista or higher (ProductVersion 6.x and above)
             Dim startInfo As New ProcessStartInfo() With {
                 .FileName = Application.StartupPath & "\" & Application.ProductName
             }

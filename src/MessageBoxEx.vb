@@ -1,7 +1,8 @@
 ' Shows standard Windows Forms message boxes and moves each one using a hook installed just before
 ' it opens. A Show overload that takes a caption stores the owner in shared state, and Initialize
 ' installs a WH_CALLWNDPROCRET hook on the calling thread. MessageBox.Show then runs, and
-' MessageBoxProc watches the messages it returns. On the first WM_INITDIALOG, it moves that window with MoveMssageBox, brings it forward and removes the hook.
+' MessageBoxProc watches the messages it returns. On the first WM_INITDIALOG, it moves that window
+' with MoveMssageBox, brings it forward and removes the hook.
 ' Because the hook handle and the owner are shared fields, only one such box can be pending at a
 ' time.
 Imports System.Runtime.InteropServices

@@ -618,8 +618,8 @@ Public Class TsmUtilities
     ''' higher. Each part is read with Val, so "10" beats "9" numerically and a non-numeric part
     ''' counts as 0. Strings with different part counts are compared over the parts both have; if
     ''' these are equal, the one with more parts is higher, so new "1.2" against current "1.2.0" is
-    ''' Smaller. For current "1.4.2", new "1.4.10" gives Greater at the
-    ''' third part, while new "1.3.9" gives Smaller at the second.
+    ''' Smaller. For current "1.4.2", new "1.4.10" gives Greater at the third part, while new
+    ''' "1.3.9" gives Smaller at the second.
     ''' </summary>
     Public Function IsNewVersion(ByVal sCurrent As String, ByVal sNew As String) As CheckVersion
 
