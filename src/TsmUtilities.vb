@@ -628,11 +628,7 @@ Public Class TsmUtilities
         If Trim(sCurrent) = "" Or Trim(sNew) = "" Then Return CheckVersion.ErrorInCheck 'corrupt
         Dim sOldVersion() As String = Split(sCurrent, ".")
         Dim sNewVersion() As String = Split(sNew, ".")
-        iUBound = UBound(sOldVersion)
-        If UBound(sNewVersion) <> iUBound Then
-            If UBound(sOldVersion) > UBound(sNewVersion) Then iUBound = UBound(sNewVersion)
-            If UBound(sOldVersion) < UBound(sNewVersion) Then iUBound = UBound(sOldVersion)
-        End If
+        iUBound = Math.Min(UBound(sOldVersion), UBound(sNewVersion))
 
         ' Start compare from left to right
         IsNewVersion = CheckVersion.Equal
