@@ -200,6 +200,19 @@ Public Class ProgramTests
         End Using
     End Sub
 
+    Private Function DownloadAndWait(url As String, target As String, withProgress As Boolean, configType As Boolean) As EventArgsFinishDownload
+        Dim finished As New Threading.ManualResetEvent(False)
+        Dim result As EventArgsFinishDownload = Nothing
+        Dim download As New ClsDownload
+        AddHandler download.Finish, Sub(sender, e)
+                                        result = e
+                                        finished.Set()
+                                    End Sub
+        download.DownloadFileAsync(url, target, withProgress, False, configType)
+        Assert.That(finished.WaitOne(30000), [Is].True)
+        Return result
+    End Function
+
     <Test>
     Public Sub ServedConfigFileLandsInItsTempFileWhichABrokenTransferReleases()
         Dim server As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
@@ -216,16 +229,7 @@ Public Class ProgramTests
                                  End Sub)
         Dim target As String = Path.Combine(_folder, "control.txt")
         For Each complete As Boolean In {True, False}
-            Dim finished As New Threading.ManualResetEvent(False)
-            Dim result As EventArgsFinishDownload = Nothing
-            Dim download As New ClsDownload
-            AddHandler download.Finish, Sub(sender, e)
-                                            result = e
-                                            finished.Set()
-                                        End Sub
-            download.DownloadFileAsync("127.0.0.1:" & port & "/control.txt", target, False, False, True)
-            Assert.That(finished.WaitOne(30000), [Is].True)
-            Assert.That(result.BoolValue, [Is].EqualTo(complete))
+            Assert.That(DownloadAndWait("127.0.0.1:" & port & "/control.txt", target, False, True).BoolValue, [Is].EqualTo(complete))
             Using tmp As FileStream = File.Open(target & ".tmp", FileMode.Open, FileAccess.ReadWrite, FileShare.None)
                 If complete Then Assert.That(tmp.Length, [Is].EqualTo(4))
             End Using
@@ -260,22 +264,11 @@ Public Class ProgramTests
                                                        context.Response.Close()
                                                    Next
                                                End Sub)
-        Dim finished As New Threading.ManualResetEvent(False)
-        Dim result As EventArgsFinishDownload = Nothing
-        Dim download As New ClsDownload
-        AddHandler download.Finish, Sub(sender, e)
-                                        result = e
-                                        finished.Set()
-                                    End Sub
         Dim target As String = Path.Combine(_folder, "DWLTmp", "served.zip")
         Directory.CreateDirectory(Path.GetDirectoryName(target))
-        download.DownloadFileAsync("127.0.0.1:" & port & "/tools/served.zip", target, True, False)
-        Assert.That(finished.WaitOne(30000), [Is].True)
-        Assert.That(result.BoolValue, [Is].True)
+        Assert.That(DownloadAndWait("127.0.0.1:" & port & "/tools/served.zip", target, True, False).BoolValue, [Is].True)
         Assert.That(File.Exists(target), [Is].False)
-        finished.Reset()
-        download.DownloadFileAsync("127.0.0.1:" & port & "/tools/Setup.exe", Path.Combine(_folder, "DWLTmp", "Setup.exe"), True, False)
-        Assert.That(finished.WaitOne(30000), [Is].True)
+        DownloadAndWait("127.0.0.1:" & port & "/tools/Setup.exe", Path.Combine(_folder, "DWLTmp", "Setup.exe"), True, False)
         server.Stop()
         Assert.That(File.Exists(Path.Combine(_folder, "DWLTmp", "Setup.exe")), [Is].True)
         Dim setup As String = Path.Combine(_folder, "DWLTmp", "Served", "Setup.exe")
