@@ -86,7 +86,7 @@ Public Class ClsDownload
     Private _dlThread As Thread
     Private _nCnt As Integer = 0
 
-    Private ReadOnly httpProtolcol As String = "http"
+    Private ReadOnly httpProtocol As String = "http"
 
 #Region "Public methods"
 
@@ -196,7 +196,7 @@ Public Class ClsDownload
                 'Create request object for downloading file from server
                 'See: https://docs.microsoft.com/en-us/dotnet/visual-basic/developing-apps/programming/computer-resources/how-to-request-response-with-uri-scheme-ftp
                 '     https://docs.microsoft.com/en-us/dotnet/api/system.net.webrequest.create?view=netframework-4.7.1
-                myWebRequest = WebRequest.Create(httpProtolcol + "://" + _url)
+                myWebRequest = WebRequest.Create(httpProtocol + "://" + _url)
             End If
 
             'https://docs.microsoft.com/en-us/dotnet/visual-basic/developing-apps/programming/computer-resources/how-to-download-files-with-ftprequest
@@ -342,7 +342,7 @@ Public Class ClsDownload
             'See: https://docs.microsoft.com/en-us/dotnet/visual-basic/developing-apps/programming/computer-resources/how-to-request-response-with-uri-scheme-ftp
             '     https://docs.microsoft.com/en-us/dotnet/api/system.net.webrequest.create?view=netframework-4.7.1
             Dim myWebRequest As WebRequest =
-                    WebRequest.Create(httpProtolcol + "://" + _url)
+                    WebRequest.Create(httpProtocol + "://" + _url)
 
             'https://docs.microsoft.com/en-us/dotnet/visual-basic/developing-apps/programming/computer-resources/how-to-download-files-with-ftprequest
             'Standard: CacheIfAvailable = 1

@@ -1,5 +1,5 @@
 ' Message bus between the controls. Every control holds its own ClsMsgWriter; Register adds it to
-' one shared list and Unegister takes it out again. Send raises the event that fits the message
+' one shared list and Unregister takes it out again. Send raises the event that fits the message
 ' type (EventMsg, ActionMsg or ScrollMsg) on every registered writer, so a message sent from one
 ' control reaches the handlers of all the others. The events are raised on the sender's thread.
 
@@ -28,7 +28,7 @@ Public Class ClsMsgWriter
         End SyncLock
     End Sub
 
-    Public Sub Unegister()
+    Public Sub Unregister()
         SyncLock RegisteredWriters
             RegisteredWriters.Remove(Me)
         End SyncLock

@@ -10,7 +10,7 @@ Partial Class CtlAction
                 components.Dispose()
             End If
             If disposing Then
-                _eGlobalEvent.Unegister()
+                _eGlobalEvent.Unregister()
             End If
         Finally
             MyBase.Dispose(disposing)

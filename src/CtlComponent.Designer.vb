@@ -16,7 +16,7 @@ Partial Class CtlComponent
             MyContainer = Nothing
 
             If disposing Then
-                _eGlobalEvent.Unegister()
+                _eGlobalEvent.Unregister()
             End If
 
         Finally

@@ -1055,9 +1055,9 @@ Partial Public Class CtlComponent
             'Get Info texts from IniFile
             For i As Integer = 1 To 100
                 sInfo = givenVersionFile.ReadValue("Main", "info" & i & "_7")
-                sInfo = ConvertIntediationPlaceholder(sInfo)
+                sInfo = ConvertIndentationPlaceholder(sInfo)
                 language = givenVersionFile.ReadValue("Main", "info" & i & "_9")
-                language = ConvertIntediationPlaceholder(language)
+                language = ConvertIndentationPlaceholder(language)
 
                 If givenVersionFile.ReadValue("Main", "info" & i & "_" & _utilities.Lcid) = "" Then
                     Exit For
@@ -1273,7 +1273,7 @@ Partial Public Class CtlComponent
     ''' lines: "~~~Item" becomes "   Item". A single "~" or tildes later in the line stay as they
     ''' are.
     ''' </summary>
-    Private Function ConvertIntediationPlaceholder(ByVal line As String) As String
+    Private Function ConvertIndentationPlaceholder(ByVal line As String) As String
         Dim returnValue As String = line
 
         Dim ma As Match = Regex.Match(line, "^(\~){2,}")

@@ -11,7 +11,7 @@ Partial Class CtlSection
             End If
             ' Reduce spam in subsection change logfile by unregistering from the global events
             If disposing Then
-                _eGlobalEvent.Unegister()
+                _eGlobalEvent.Unregister()
             End If
         Finally
             MyBase.Dispose(disposing)

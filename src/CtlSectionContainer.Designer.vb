@@ -15,7 +15,7 @@ Partial Class CtlSectionContainer
                 components.Dispose()
             End If
             If disposing Then
-                _eGlobalEvent.Unegister()
+                _eGlobalEvent.Unregister()
             End If
         Finally
             MyBase.Dispose(disposing)

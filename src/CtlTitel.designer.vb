@@ -11,7 +11,7 @@ Partial Class CtlTitel
             End If
 
             If disposing Then
-                Me._eGlobalEvent.Unegister()
+                Me._eGlobalEvent.Unregister()
             End If
 
         Finally

@@ -2,7 +2,7 @@
 ' it opens. A Show overload that takes a caption stores the owner in shared state, and Initialize
 ' installs a WH_CALLWNDPROCRET hook on the calling thread. MessageBox.Show then runs, and
 ' MessageBoxProc watches the messages it returns. On the first WM_INITDIALOG, it moves that window
-' with MoveMssageBox, brings it forward and removes the hook.
+' with MoveMessageBox, brings it forward and removes the hook.
 ' Because the hook handle and the owner are shared fields, only one such box can be pending at a
 ' time.
 Imports System.Runtime.InteropServices
@@ -21,7 +21,7 @@ Public NotInheritable Class MessageBoxEx
     ''' </summary>
     Private Shared WH_CALLWNDPROCRET As Integer = &HC
     ''' <summary>
-    ''' Owner of the box being shown. MoveMssageBox reads it from inside the hook, so it must be set
+    ''' Owner of the box being shown. MoveMessageBox reads it from inside the hook, so it must be set
     ''' before Initialize.
     ''' </summary>
     Private Shared _owner As Form
@@ -202,9 +202,9 @@ Public NotInheritable Class MessageBoxEx
             ' The first WM_INITDIALOG triggers the move and ends the hook.
             If cwp.message = WM_INITDIALOG Then
                 ' Failures are swallowed so the hook is still removed. For example, an owner of
-                ' Nothing makes MoveMssageBox throw, and the box keeps its default position.
+                ' Nothing makes MoveMessageBox throw, and the box keeps its default position.
                 Try
-                    Call MoveMssageBox(cwp.hwnd)
+                    Call MoveMessageBox(cwp.hwnd)
                     Call SetForegroundWindow(cwp.hwnd)
                 Catch ex As Exception
                 End Try
@@ -223,7 +223,7 @@ Public NotInheritable Class MessageBoxEx
     ''' <summary>
     ''' Computes a centred position for the box and moves it without changing its size.
     ''' </summary>
-    Private Shared Sub MoveMssageBox(hChildWnd As IntPtr)
+    Private Shared Sub MoveMessageBox(hChildWnd As IntPtr)
         Dim parentScreen As Screen = Screen.FromHandle(_owner.Handle)
         Dim ChildRect As Rectangle = New Rectangle(0, 0, 0, 0)
         Dim ParentRect As Rectangle = New Rectangle(0, 0, 0, 0)

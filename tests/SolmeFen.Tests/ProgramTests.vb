@@ -37,7 +37,7 @@ Public Class ProgramTests
         receiver.Writer.Register()
         sender.Send("Event", "pkg.zip", "True", "")
         sender.Send(ClsMsgWriter.MessageArg.ActionType, "ButCan.Enable", "", "")
-        receiver.Writer.Unegister()
+        receiver.Writer.Unregister()
         sender.Send("Event", "SCAN", "", "")
         Assert.That(receiver.Received, [Is].EqualTo(New String() {"Event:pkg.zip:True", "Action:ButCan.Enable"}))
     End Sub
