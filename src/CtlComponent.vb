@@ -209,9 +209,9 @@ Partial Public Class CtlComponent
             Dim iWidthLabelInfo = Convert.ToInt32(TableLayoutPanel_Left.Width - (10 + 20) * _utilities.DpiScalingFactor)
 
             InformationLabel.MaximumSize = New Size(iWidthLabelInfo, 0)
-            Dim iLocationIy As Integer = InformationLabel.Location.X
-            Dim iLocationIx As Integer = Convert.ToInt32(45 * _utilities.DpiScalingFactor)
-            InformationLabel.Location = New Point(iLocationIy, iLocationIx)
+            Dim iLocationX As Integer = InformationLabel.Location.X
+            Dim iLocationY As Integer = Convert.ToInt32(45 * _utilities.DpiScalingFactor)
+            InformationLabel.Location = New Point(iLocationX, iLocationY)
             InformationLabel.Size = New Size(TableLayoutPanel_Left.Width, InformationLabel.Height)
         End If
 
@@ -791,7 +791,7 @@ Partial Public Class CtlComponent
         Log.Logger.Log(Nothing, log4net.Core.Level.Verbose, "+++", Nothing)
 
         Dim returnValue As Boolean = True
-        Dim item As RegElement.InstallationState
+        Dim state As RegElement.InstallationState
         Dim executingAssemblyName As AssemblyName = Assembly.GetExecutingAssembly().GetName()
 
         Log.Logger.Log(Nothing, log4net.Core.Level.Verbose, "+++", Nothing)
@@ -806,13 +806,13 @@ Partial Public Class CtlComponent
 
         Dim elements As List(Of RegElement)
         Dim sSearch As String
-        Dim productKey As String
+        Dim bundleUpgradeKey As String
         Dim upgradeKey As String
         Dim appId As String
         Dim ApplicationType As String
         Dim sVersionField As String
-        Dim sInfo As String
-        Dim language As String
+        Dim sInfo7 As String
+        Dim sInfo9 As String
         Dim checker As New ClsVersionChecker
 
         _myElement = New RegElement
@@ -822,7 +822,7 @@ Partial Public Class CtlComponent
         ' code, an AppId, and finally a plain search string. With none of these, no installed copy
         ' is looked up.
         sSearch = _versionFile.GetSetupSearchString("install")
-        productKey = givenVersionFile.ReadValue("install", "BundleUpgradeCode")
+        bundleUpgradeKey = givenVersionFile.ReadValue("install", "BundleUpgradeCode")
         upgradeKey = givenVersionFile.ReadValue("install", "UpgradeCode")
         appId = givenVersionFile.ReadValue("install", "AppId")
         ApplicationType = givenVersionFile.ReadValue("install", "Type")
@@ -850,7 +850,7 @@ Partial Public Class CtlComponent
             Dim attr As AssemblyDateAttribute = CType(Attribute.GetCustomAttribute(Assembly.GetExecutingAssembly(), GetType(AssemblyDateAttribute)), AssemblyDateAttribute)
             labelInstalledVersion.Text = attr.FileDate
 
-        ElseIf sSearch = "" And productKey = "" And upgradeKey = "" And ApplicationType = "DeviceDescription" Then
+        ElseIf sSearch = "" And bundleUpgradeKey = "" And upgradeKey = "" And ApplicationType = "DeviceDescription" Then
             Dim testpath As String = givenVersionFile.ReadValue("install", "Destination")
             If testpath.StartsWith("\") Then
                 testpath = testpath.Remove(0, 1)
@@ -859,7 +859,7 @@ Partial Public Class CtlComponent
             ' leading backslash, is appended. For example "dev/x/" with "\fw" gives "dev/x\fw".
             sSearch = componentPath.Substring(0, componentPath.Length - 1) & "\" & testpath
 
-            Dim eleme As List(Of RegElement) = checker.IfProductIsInstalled(
+            elements = checker.IfProductIsInstalled(
                                                 "",
                                                 sSearch,
                                                 ClsVersionChecker.EAppType.DeviceDescription,
@@ -868,8 +868,8 @@ Partial Public Class CtlComponent
 
             ' Only the first match is used; it carries the local version and installation date
             ' shown in the label and its tooltip.
-            If eleme.Count > 0 Then
-                _myElement = eleme(0)
+            If elements.Count > 0 Then
+                _myElement = elements(0)
                 ToolTipLocalInstallDate.SetToolTip(labelInstalledVersion, _utilities.ConvertDateFormLongToString(_myElement.InstallationDate))
                 ' Shows the "new" badge when the installation date is recent.
                 IsComponentNew(_myElement.InstallationDate)
@@ -877,9 +877,9 @@ Partial Public Class CtlComponent
                 labelInstalledVersion.Text = _myElement.LocalVersion
             End If
 
-        ElseIf productKey <> "" Then
+        ElseIf bundleUpgradeKey <> "" Then
             elements = checker.IfProductIsInstalled(
-                productKey,
+                bundleUpgradeKey,
                 sSearch,
                 ClsVersionChecker.EAppType.ApplicationByBundleUpgradeCode,
                 sVersionField,
@@ -1001,12 +1001,12 @@ Partial Public Class CtlComponent
 
         ' SetState returns the computed state; it drives the return value and the temp cleanup
         ' below.
-        item = _myElement.SetState()
+        state = _myElement.SetState()
 
-        If item = RegElement.InstallationState.Same And _myElement.Priority = 1 Then
+        If state = RegElement.InstallationState.Same And _myElement.Priority = 1 Then
             returnValue = False
 
-        ElseIf item = RegElement.InstallationState.Newer And _myElement.Priority = 1 Then
+        ElseIf state = RegElement.InstallationState.Newer And _myElement.Priority = 1 Then
             returnValue = False
         Else
             If (_myElement.ComponentState = RegElement.InstallationState.FileUnzippedButNotInstalled) And (ApplicationType = "DeviceDescription") Then
@@ -1023,8 +1023,8 @@ Partial Public Class CtlComponent
             SetIcon()
 
             'Clean DWLTmp after Download for newer and same components
-            If item = RegElement.InstallationState.Same Or
-            item = RegElement.InstallationState.Newer Then
+            If state = RegElement.InstallationState.Same Or
+            state = RegElement.InstallationState.Newer Then
                 ' Mid is 1-based, and length minus 4 drops a four-character extension such as
                 ' ".zip", so "pkg.zip" becomes "pkg". A Filename shorter than four characters
                 ' makes Mid throw.
@@ -1045,7 +1045,7 @@ Partial Public Class CtlComponent
             End If
 
             'Additional Actions for Prio1 Components
-            If _myElement.Priority = 1 And item = RegElement.InstallationState.FileNotLoaded Then
+            If _myElement.Priority = 1 And state = RegElement.InstallationState.FileNotLoaded Then
                 ' Announces that a Priority 1 package still has to be downloaded.
                 _eGlobalEvent.Send("Event", "PrioCompFound", "", "")
             End If
@@ -1054,17 +1054,17 @@ Partial Public Class CtlComponent
 
             'Get Info texts from IniFile
             For i As Integer = 1 To 100
-                sInfo = givenVersionFile.ReadValue("Main", "info" & i & "_7")
-                sInfo = ConvertIndentationPlaceholder(sInfo)
-                language = givenVersionFile.ReadValue("Main", "info" & i & "_9")
-                language = ConvertIndentationPlaceholder(language)
+                sInfo7 = givenVersionFile.ReadValue("Main", "info" & i & "_7")
+                sInfo7 = ConvertIndentationPlaceholder(sInfo7)
+                sInfo9 = givenVersionFile.ReadValue("Main", "info" & i & "_9")
+                sInfo9 = ConvertIndentationPlaceholder(sInfo9)
 
                 If givenVersionFile.ReadValue("Main", "info" & i & "_" & _utilities.Lcid) = "" Then
                     Exit For
                 End If
 
-                _sInfo7 = _sInfo7 & sInfo & Environment.NewLine
-                _sInfo9 = _sInfo9 & language & Environment.NewLine
+                _sInfo7 = _sInfo7 & sInfo7 & Environment.NewLine
+                _sInfo9 = _sInfo9 & sInfo9 & Environment.NewLine
             Next i
 
             'Is a reboot requested from .exe?
