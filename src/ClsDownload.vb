@@ -136,9 +136,9 @@ Public Class ClsDownload
     ''' <param name="givenDestination">Destination where file shall be stored.</param>
     ''' <param name="givenWithProgress">Entries should be fired (progress).</param>
     ''' <param name="onlyUnzip">No download wanted</param>
-    ''' <param name="bType">Type of download (site, config)</param>
+    ''' <param name="bConfigFile">True for a config file, False for a package</param>
     Public Sub DownloadFileAsync(givenUrl As String, givenDestination As String, givenWithProgress As Boolean,
-        onlyUnzip As Boolean, Optional bType As Boolean = False)
+        onlyUnzip As Boolean, Optional bConfigFile As Boolean = False)
 
         Const True_Underscored As Boolean = True
         Const False_Underscored As Boolean = False
@@ -153,7 +153,7 @@ Public Class ClsDownload
             Return
         End If
 
-        Select Case bType
+        Select Case bConfigFile
             Case False_Underscored
                 _dlThread = New Thread(AddressOf DownloadThread)
                 _dlThread.Start()
@@ -438,10 +438,10 @@ Public Class ClsDownload
         Try
             RaiseEvent UnZip(Me, New EventArgsInteger(0))
 
-            Dim mySs As Unzip
+            Dim myUnzip As Unzip
             If UCase(Right(_destination, 3)) = "ZIP" Then
-                mySs = New Unzip(_destination, Path.GetDirectoryName(_destination) & "\")
-                mySs.UnzipNow()
+                myUnzip = New Unzip(_destination, Path.GetDirectoryName(_destination) & "\")
+                myUnzip.UnzipNow()
                 _utilities.KillTsm(_destination)
             End If
 

@@ -22,7 +22,7 @@ Public Class CtlSection
     ''' True only while UpdateComp writes the header checkbox, so CheckedChanged does not push that
     ''' computed state back into every component.
     ''' </summary>
-    Private _bBCheckBox1NoEvent As Boolean = False
+    Private _bSectionCheckboxNoEvent As Boolean = False
     ''' <summary>
     ''' Components in display order; a component's index decides its vertical position when it is
     ''' added.
@@ -72,7 +72,7 @@ Public Class CtlSection
                 End If
             Next
 
-            _bBCheckBox1NoEvent = True
+            _bSectionCheckboxNoEvent = True
             ' The order matters: zero selections give Unchecked, any selection gives
             ' Indeterminate, and the last test upgrades to Checked when all are selected. Example:
             ' with 3 components, 2 selected stays Indeterminate and 3 selected ends Checked.
@@ -96,7 +96,7 @@ Public Class CtlSection
             End If
             ' The guard is cleared before broadcasting, so later user clicks on the header reach
             ' the components again.
-            _bBCheckBox1NoEvent = False
+            _bSectionCheckboxNoEvent = False
 
 
             ' ButtonUpdate is announced only after the header reflects the new counts.
@@ -167,7 +167,7 @@ Public Class CtlSection
         Log.Logger.Log(Nothing, log4net.Core.Level.Verbose, "+++", Nothing)
         ' A user click copies Checked to every component. Indeterminate is only set under the
         ' guard, so that state never reaches this loop.
-        If (Not _bBCheckBox1NoEvent) Then
+        If (Not _bSectionCheckboxNoEvent) Then
             For n As Integer = 0 To _componentList.Count - 1
                 _componentList(n).SelectComp = SectionCheckbox.Checked
             Next

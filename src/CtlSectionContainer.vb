@@ -61,22 +61,22 @@ Public Class CtlSectionContainer
         Log.Logger.Log(Nothing, log4net.Core.Level.Trace, "Key: " & e.Key, Nothing)
 
         If e.Key = "ButtonUpdate" Then
-            ' s counts the items from GetDwlItems and drives ButDl. dl counts the items from
-            ' GetInstItems and drives ButInst.
-            Dim s As Integer = 0
-            Dim dl As Integer = 0
+            ' dwlItems counts the items from GetDwlItems and drives ButDl, instItems those from
+            ' GetInstItems, which drive ButInst.
+            Dim dwlItems As Integer = 0
+            Dim instItems As Integer = 0
             For i As Integer = 0 To _sectionList.Count - 1
-                s += _sectionList(i).GetDwlItems()
-                dl += _sectionList(i).GetInstItems()
+                dwlItems += _sectionList(i).GetDwlItems()
+                instItems += _sectionList(i).GetInstItems()
             Next
-            If s > 0 Then
+            If dwlItems > 0 Then
                 ' When the count is positive but ScanStartPossible is False, nothing is sent, so
                 ' the button keeps its previous state.
                 If _utilities.ScanStartPossible Then _eGlobalEvent.Send("Action", "ButDl.Enable", "", "")
             Else
                 _eGlobalEvent.Send("Action", "ButDl.Disable", "", "")
             End If
-            If dl > 0 Then
+            If instItems > 0 Then
                 If _utilities.ScanStartPossible Then _eGlobalEvent.Send("Action", "ButInst.Enable", "", "")
             Else
                 _eGlobalEvent.Send("Action", "ButInst.Disable", "", "")

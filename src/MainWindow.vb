@@ -22,7 +22,7 @@ Public Class MainWindow
     Private _configIniFileWork As ClsIniFileWork
     Private _bWizDwl As Boolean
     Private _regElActfirstDwl As New RegElement
-    Private _bLoadCfgFile As EnState = EnState.EnStop
+    Private _loadCfgFileState As EnState = EnState.EnStop
     Private _retryCounter As Integer = 0
     Private ReadOnly _configurationFileList As New List(Of String)
     Private _sDownload As String
@@ -244,7 +244,7 @@ Public Class MainWindow
         If ((Not boolValue) And ((_retryCounter >= _utilities.MaxRetries) Or (e.IntegerValue >= _utilities.MaxRetries))) Then
             MessageBoxEx.Show(Me, _utilities.GetText("tooManyDownloadRetries"), MessageBoxIcon.Warning)
             Log.Warn(_utilities.GetText("tooManyDownloadRetries"))
-            _bLoadCfgFile = EnState.EnFilesLoaded
+            _loadCfgFileState = EnState.EnFilesLoaded
             ' unlock and update the user and try to return a propper TSM state 
             ShowSections()
             ' show info is set to end download process
@@ -255,7 +255,7 @@ Public Class MainWindow
 
         If (boolValue And (Not _bWizDwl)) Then
             ' remove the no longer needed temp file and rename to working file 
-            If _bLoadCfgFile = EnState.EnLoadConfigFile Then
+            If _loadCfgFileState = EnState.EnLoadConfigFile Then
                 ' while known ConfigFile has now been downloaded do the next step 
                 If File.Exists(stringValue) Then _utilities.KillTsm(stringValue)
                 If File.Exists($"{stringValue}.tmp") Then
@@ -265,7 +265,7 @@ Public Class MainWindow
                 End If
 
                 'check, if control.txt is already downloaded 
-                _bLoadCfgFile = EnState.EnGetFiles
+                _loadCfgFileState = EnState.EnGetFiles
                 InstallCtl.ProgressInfo(_utilities.GetText("checkingComponents"))
                 InstallCtl.Marquee()
                 Dim sSection, sUrl As String
@@ -287,7 +287,7 @@ Public Class MainWindow
                     Loop While iComp <= 100
                     iSection += 1
                 Loop While iSection <= 100
-                _bLoadCfgFile = EnState.EnLoadFiles
+                _loadCfgFileState = EnState.EnLoadFiles
 
                 If _configurationFileList.Count > 0 Then
                     ' now load the files listed 
@@ -302,7 +302,7 @@ Public Class MainWindow
             Else
                 ' we are running by configFile now ; remove most recent file from list
 
-                If _bLoadCfgFile = EnState.EnLoadFiles Then
+                If _loadCfgFileState = EnState.EnLoadFiles Then
                     If System.IO.File.Exists(stringValue) Then _utilities.KillTsm(stringValue)
                     If System.IO.File.Exists($"{stringValue}.tmp") Then
                         _utilities.RenameTsm($"{stringValue}.tmp", stringValue)
@@ -325,7 +325,7 @@ Public Class MainWindow
 
                     If _configurationFileList.Count = 0 Then
                         ' while all files from list are done do now the next step 
-                        _bLoadCfgFile = EnState.EnFilesLoaded
+                        _loadCfgFileState = EnState.EnFilesLoaded
                         InstallCtl.ProgressInfo(_utilities.GetText("PTBuild"))
                         InstallCtl.Marquee()
                         ShowSections()
@@ -355,7 +355,7 @@ Public Class MainWindow
                         End If
 
                         'Start Installation when all downloads are finished
-                        Dim listSDeinst As New List(Of String)
+                        Dim listShownMessages As New List(Of String)
                         Dim listRegEl As List(Of RegElement) = SectionContainer.GetSections("INSTDD") 'INSTDD
                         Dim iVal As Integer = listRegEl.Count
                         For i As Integer = 0 To iVal - 1
@@ -371,21 +371,21 @@ Public Class MainWindow
                             _eGlobalEvent.Send("Event", "ButtonUpdate", "", "")
 
                             If (Not _regElActfirstDwl.PostDowloadMessage7 = "") Then
-                                If (Not listSDeinst.Contains(_regElActfirstDwl.PostDowloadMessage7)) Then
-                                    listSDeinst.Add(_regElActfirstDwl.PostDowloadMessage7)
-                                    Dim sIDDeInst As String
+                                If (Not listShownMessages.Contains(_regElActfirstDwl.PostDowloadMessage7)) Then
+                                    listShownMessages.Add(_regElActfirstDwl.PostDowloadMessage7)
+                                    Dim sPostDownloadMessage As String
                                     If _utilities.Lcid = 7 Then 'german = 7
-                                        sIDDeInst = _regElActfirstDwl.PostDowloadMessage7
+                                        sPostDownloadMessage = _regElActfirstDwl.PostDowloadMessage7
                                     Else
-                                        sIDDeInst = _regElActfirstDwl.PostDowloadMessage9
+                                        sPostDownloadMessage = _regElActfirstDwl.PostDowloadMessage9
                                     End If
-                                    sIDDeInst = sIDDeInst.Replace("\r\n", Environment.NewLine)
+                                    sPostDownloadMessage = sPostDownloadMessage.Replace("\r\n", Environment.NewLine)
                                     Dim elements As List(Of RegElement) _
                                         = listRegEl.FindAll(Function(x) x.PostDowloadMessage7 = _regElActfirstDwl.PostDowloadMessage7)
                                     If elements.Count > 1 Then
-                                        MessageBoxEx.Show(Me, sIDDeInst, MessageBoxIcon.Information)
+                                        MessageBoxEx.Show(Me, sPostDownloadMessage, MessageBoxIcon.Information)
                                     Else
-                                        MessageBoxEx.Show(Me, sIDDeInst, _utilities.SThisApplicationName + " - " + _regElActfirstDwl.Filename, MessageBoxIcon.Information)
+                                        MessageBoxEx.Show(Me, sPostDownloadMessage, _utilities.SThisApplicationName + " - " + _regElActfirstDwl.Filename, MessageBoxIcon.Information)
                                     End If
                                 End If
                             End If
@@ -422,9 +422,9 @@ Public Class MainWindow
         Else
             If boolValue And _bWizDwl Then
                 'Run Installation
-                Dim _stmp As String = _regElActfirstDwl.ServerComponentUrl.Replace("/", "\")
+                Dim sComponentPath As String = _regElActfirstDwl.ServerComponentUrl.Replace("/", "\")
 
-                Process.Start(_utilities.ApplicationDataPath + "\DWLTmp\" + _stmp + _regElActfirstDwl.OnlineVersion + "\" + _regElActfirstDwl.SetupName)
+                Process.Start(_utilities.ApplicationDataPath + "\DWLTmp\" + sComponentPath + _regElActfirstDwl.OnlineVersion + "\" + _regElActfirstDwl.SetupName)
                 Log.Info("Closing TSM due to TSM self update")
                 End
             Else
@@ -432,11 +432,11 @@ Public Class MainWindow
                 _retryCounter += 1
                 If _retryCounter <= _utilities.MaxRetries Then
                     ' if we are running by configFile then file must be reloaded from next configFile entry 
-                    If _bLoadCfgFile = EnState.EnLoadConfigFile Then
+                    If _loadCfgFileState = EnState.EnLoadConfigFile Then
                         UpdateControlTxt()
                         Exit Sub
                     Else
-                        If _bLoadCfgFile = EnState.EnLoadFiles Then
+                        If _loadCfgFileState = EnState.EnLoadFiles Then
                             If _configurationFileList.Count = 0 Then
                                 GoTo bDone
                             End If
@@ -818,7 +818,7 @@ bDone:
         If (_configIniFileWork.ReadValue("main", "Local", "") = "") Then
             UpdateControlTxt()
         Else ' Lokale control.txt exists
-            _bLoadCfgFile = EnState.EnGetFiles
+            _loadCfgFileState = EnState.EnGetFiles
             InstallCtl.ProgressInfo(_utilities.GetText("checkingComponents"))
             InstallCtl.Marquee()
             Dim sSection, sUrl, sPath, sTarget As String
@@ -880,7 +880,7 @@ bDone:
             End If
         End If
 
-        Dim stmp As String
+        Dim sPackageName As String
         For i = 0 To listRegEl.Count - 1
             If _utilities.GlobalAbortActive Then
                 StartDownload = False
@@ -890,10 +890,10 @@ bDone:
             End If
 
             _regElActfirstDwl = CType(listRegEl.Item(i), RegElement)
-            stmp = Mid(_regElActfirstDwl.Filename, 1, _regElActfirstDwl.Filename.Length - 4)
+            sPackageName = Mid(_regElActfirstDwl.Filename, 1, _regElActfirstDwl.Filename.Length - 4)
             InstallCtl.SetInfoText(_regElActfirstDwl.Filename)
 
-            If Not _regElActfirstDwl.CheckIfFileIsInCache(_regElActfirstDwl.GetFileComponentUrl() + _regElActfirstDwl.OnlineVersion + "\" + stmp + "\" _
+            If Not _regElActfirstDwl.CheckIfFileIsInCache(_regElActfirstDwl.GetFileComponentUrl() + _regElActfirstDwl.OnlineVersion + "\" + sPackageName + "\" _
                                                           + _regElActfirstDwl.SetupName) Then
 
                 _eGlobalEvent.Send("Event", "IncrementCurrentPacketNumber", "", "")
@@ -935,26 +935,26 @@ bDone:
         Dim sLocComp As String
         Dim iVal As Integer
         Dim objProcess1, objProcess2 As Process
-        Dim sAfterSplit, sRegKey As String
+        Dim sAfterSplit, sPackagePath As String
         Dim fws As FormWindowState
         Dim bInstallerRestartsComputer As Boolean
 
         If _bWizDwl Then
-            Dim stmp As String
-            Dim lemp As String
-            Dim mtmp As String
+            Dim sNewExe As String
+            Dim sCurrentExe As String
+            Dim sSetup As String
 
             'Get and run _regElActfirstDwl
             Dim objProcess3 As New System.Diagnostics.Process
 
-            Dim _stmp As String = _regElActfirstDwl.ServerComponentUrl.Replace("/", "\")
+            Dim sComponentPath As String = _regElActfirstDwl.ServerComponentUrl.Replace("/", "\")
 
-            stmp = _utilities.ApplicationDataPath + "\DWLTmp\" + _stmp + System.Windows.Forms.Application.ProductName + ".exe"
-            lemp = System.Windows.Forms.Application.StartupPath + "\" + System.Windows.Forms.Application.ProductName + ".exe"
-            mtmp = _utilities.ApplicationDataPath + "\DWLTmp\" + _stmp + _regElActfirstDwl.SetupName
+            sNewExe = _utilities.ApplicationDataPath + "\DWLTmp\" + sComponentPath + System.Windows.Forms.Application.ProductName + ".exe"
+            sCurrentExe = System.Windows.Forms.Application.StartupPath + "\" + System.Windows.Forms.Application.ProductName + ".exe"
+            sSetup = _utilities.ApplicationDataPath + "\DWLTmp\" + sComponentPath + _regElActfirstDwl.SetupName
 
-            objProcess3.StartInfo.Arguments = """" + stmp + """" + " """ + lemp + """"
-            objProcess3.StartInfo.FileName = mtmp
+            objProcess3.StartInfo.Arguments = """" + sNewExe + """" + " """ + sCurrentExe + """"
+            objProcess3.StartInfo.FileName = sSetup
             objProcess3.StartInfo.UseShellExecute = True
             objProcess3.StartInfo.Verb = "runas"
             objProcess3.Start()
@@ -1012,8 +1012,8 @@ bDone:
                                 Loop
                                 _utilities.AskBeforeClosingTsm = False
                             End If
-                            sRegKey = _regElActfirstDwl.ServerComponentUrl.Replace("/", "\") & _regElActfirstDwl.OnlineVersion & "\"
-                            sRegKey = sRegKey + Mid(_regElActfirstDwl.Filename, 1, _regElActfirstDwl.Filename.Length - 4)
+                            sPackagePath = _regElActfirstDwl.ServerComponentUrl.Replace("/", "\") & _regElActfirstDwl.OnlineVersion & "\"
+                            sPackagePath = sPackagePath + Mid(_regElActfirstDwl.Filename, 1, _regElActfirstDwl.Filename.Length - 4)
                             InstallCtl.SetInfoText(_utilities.GetText("sIDInst") & " " & _regElActfirstDwl.Filename)
                             If _regElActfirstDwl.RestartBlockArgument.Length > 0 Then
                                 objProcess2.StartInfo.Arguments = _regElActfirstDwl.RestartBlockArgument
@@ -1021,7 +1021,7 @@ bDone:
                             Else
                                 objProcess2.StartInfo.Arguments = ""
                             End If
-                            objProcess2.StartInfo.FileName = _utilities.ApplicationDataPath + "\DWLTmp\" & sRegKey & "\" & _regElActfirstDwl.SetupName
+                            objProcess2.StartInfo.FileName = _utilities.ApplicationDataPath + "\DWLTmp\" & sPackagePath & "\" & _regElActfirstDwl.SetupName
                             _utilities.AskBeforeClosingTsm = True
                             objProcess2.Start()
                             Do Until objProcess2.HasExited
@@ -1034,10 +1034,10 @@ bDone:
                             If objProcess2.HasExited AndAlso objProcess2.ExitCode = 0 Then
                                 If DialogResult.Yes = MessageBoxEx.Show(Me, String.Format(_utilities.GetText("MSGSaveSetupFiles"), SectionContainer.GetComponentTitle(_regElActfirstDwl.Filename)), MessageBoxButtons.YesNo, MessageBoxIcon.Question) Then
                                     'copy setup files to archive path
-                                    Dim sRegKey2 = _utilities.GetApplicationArchivePath & "\" & _regElActfirstDwl.ServerComponentUrl.Replace("/", "\").Replace("TSM", "")
-                                    sRegKey2 = sRegKey2 + Mid(_regElActfirstDwl.Filename, 1, _regElActfirstDwl.Filename.Length - 4)
-                                    sRegKey2 = sRegKey2 + "\" & _regElActfirstDwl.OnlineVersion & "\"
-                                    _utilities.CopyDirectory(_utilities.ApplicationDataPath + "\DWLTmp\" & sRegKey & "\", sRegKey2, True)
+                                    Dim sArchivePath = _utilities.GetApplicationArchivePath & "\" & _regElActfirstDwl.ServerComponentUrl.Replace("/", "\").Replace("TSM", "")
+                                    sArchivePath = sArchivePath + Mid(_regElActfirstDwl.Filename, 1, _regElActfirstDwl.Filename.Length - 4)
+                                    sArchivePath = sArchivePath + "\" & _regElActfirstDwl.OnlineVersion & "\"
+                                    _utilities.CopyDirectory(_utilities.ApplicationDataPath + "\DWLTmp\" & sPackagePath & "\", sArchivePath, True)
                                 End If
                                 'Delete DWLTmp Update Folder
                                 _utilities.DeleteTsm(_utilities.ApplicationDataPath & "\DWLTmp\" & _regElActfirstDwl.ServerComponentUrl.Replace("/", "\") & _regElActfirstDwl.OnlineVersion & "\", True)
@@ -1149,7 +1149,7 @@ bDone:
             InstallCtl.SetInfoText(_utilities.GetText("UpdateConfigFile"))
             InstallCtl.ProgressInfo(_utilities.GetText("PTConnect"))
             InstallCtl.Marquee()
-            _bLoadCfgFile = EnState.EnLoadConfigFile
+            _loadCfgFileState = EnState.EnLoadConfigFile
 
             'used for start download with background worker
             _downloadControl.DownloadFileAsync(_utilities.UrlOfControlTxt + "/control.txt", _utilities.ConfigFilesPath + "\control.txt", False, False, True)

@@ -92,13 +92,13 @@ Public Class RegElement
         ' matches.
         ComponentState = InstallationState.CheckError
         If LocalVersion = "" Then
-            Dim sFileNameDestPathMd5 As String
+            Dim sFileNameArchivePath As String
             Dim sFileNameDestPath As String
             ' No separator is added before the version, e.g. "TSM/Tools/" and "2.1" give
             ' DWLTmp\TSM\Tools\2.1\; the archive path drops every "TSM\" segment, giving the
             ' archive path plus "\Tools\".
             sFileNameDestPath = _utilities.ApplicationDataPath & "\DWLTmp\" & Replace(ServerComponentUrl, "/", "\") & OnlineVersion & "\"
-            sFileNameDestPathMd5 = _utilities.GetApplicationArchivePath() & "\" & Replace(Replace(ServerComponentUrl, "/", "\"), "TSM\", "")
+            sFileNameArchivePath = _utilities.GetApplicationArchivePath() & "\" & Replace(Replace(ServerComponentUrl, "/", "\"), "TSM\", "")
 
             ' Order matters: a leftover downloaded file wins over an unpacked folder, which wins
             ' over the archive.
@@ -106,8 +106,8 @@ Public Class RegElement
                 ComponentState = InstallationState.FileDownloadedButNotUnZipped
             ElseIf Directory.Exists(sFileNameDestPath & sFileNameOhneExt) Then
                 ComponentState = InstallationState.FileUnzippedButNotInstalled
-            ElseIf Directory.Exists(sFileNameDestPathMd5 & sFileNameOhneExt) And Not InstallationType.Equals("Application") Then
-                If Directory.GetDirectories(sFileNameDestPathMd5 & sFileNameOhneExt).Length = 0 Then
+            ElseIf Directory.Exists(sFileNameArchivePath & sFileNameOhneExt) And Not InstallationType.Equals("Application") Then
+                If Directory.GetDirectories(sFileNameArchivePath & sFileNameOhneExt).Length = 0 Then
                     ComponentState = InstallationState.FileNotLoaded
                 Else
                     ComponentState = InstallationState.Same

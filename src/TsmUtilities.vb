@@ -936,7 +936,7 @@ Public Class TsmUtilities
 
         Dim oKey As RegistryKey
         Dim sRegKey As String = ""
-        Dim div As RegElement
+        Dim element As RegElement
         Dim instVer As New List(Of RegElement)()
 
         Try
@@ -955,21 +955,21 @@ Public Class TsmUtilities
                     Registry.LocalMachine _
                         .OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Uninstall\" & strKeyName)
 
-                div = New RegElement()
+                element = New RegElement()
 
                 sRegKey = strKeyName.ToString()
 
-                div.Key = strKeyName.ToString()
+                element.Key = strKeyName.ToString()
 
-                div.Name = GetStringRegValue(oKey, "DisplayName", "")
+                element.Name = GetStringRegValue(oKey, "DisplayName", "")
 
-                div.LocalVersion = GetVersion(sVersionField, oKey, nNoOfPoints)
+                element.LocalVersion = GetVersion(sVersionField, oKey, nNoOfPoints)
 
-                div.UninstallString = GetStringRegValue(oKey, "UninstallString", "")
+                element.UninstallString = GetStringRegValue(oKey, "UninstallString", "")
 
-                div.InstallationDate = GetLongRegValue(oKey, "InstallDate", 0)
+                element.InstallationDate = GetLongRegValue(oKey, "InstallDate", 0)
 
-                instVer.Add(div)
+                instVer.Add(element)
 
                 oKey.Close()
 
