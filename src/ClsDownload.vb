@@ -140,9 +140,6 @@ Public Class ClsDownload
     Public Sub DownloadFileAsync(givenUrl As String, givenDestination As String, givenWithProgress As Boolean,
         onlyUnzip As Boolean, Optional bConfigFile As Boolean = False)
 
-        Const True_Underscored As Boolean = True
-        Const False_Underscored As Boolean = False
-
         Log.Logger.Log(Nothing, log4net.Core.Level.Verbose, "+++", Nothing)
         _url = givenUrl
         _destination = givenDestination
@@ -154,10 +151,10 @@ Public Class ClsDownload
         End If
 
         Select Case bConfigFile
-            Case False_Underscored
+            Case False
                 _dlThread = New Thread(AddressOf DownloadThread)
                 _dlThread.Start()
-            Case True_Underscored
+            Case True
                 _dlThread = New Thread(AddressOf ConfigDownloadThread)
                 _dlThread.Start()
         End Select

@@ -41,7 +41,7 @@ Public Class CtlAction
     Private Sub _eGlobalEvent_EventMsg(sender As Object, e As EventArgsMessage) Handles _eGlobalEvent.EventMsg
         Log.Logger.Log(Nothing, log4net.Core.Level.Verbose, "+++", Nothing)
         Log.Logger.Log(Nothing, log4net.Core.Level.Trace, "Key: " & e.Key, Nothing)
-        If CBool(e.Key = "UpdateLng") Then
+        If e.Key = "UpdateLng" Then
 
             ' Load sets only tooltips, so captions keep the designer's German text until the first
             ' "UpdateLng" message arrives.
@@ -74,42 +74,42 @@ Public Class CtlAction
     ''' </summary>
     Private Sub _eGlobalEvent_ActionMsg(sender As Object, e As EventArgsMessage) Handles _eGlobalEvent.ActionMsg
         Log.Logger.Log(Nothing, log4net.Core.Level.Verbose, "+++", Nothing)
-        If Not ButtonInstallation.Enabled And CBool(e.Key = "ButInst.Enable") Then
+        If Not ButtonInstallation.Enabled And e.Key = "ButInst.Enable" Then
             ButtonInstallation.Enabled = True
         End If
 
         ' Download is enabled only when online, or when offline in local mode. For example,
         ' NoInternetConnection True and TsmIsRunningInLocalMode False leave it disabled even on
         ' "ButDl.Enable".
-        If (Not ButtonDownload.Enabled And CBool(e.Key = "ButDl.Enable") = True) And
+        If (Not ButtonDownload.Enabled And e.Key = "ButDl.Enable") And
            (_utilities.NoInternetConnection = False Or
            (_utilities.NoInternetConnection = True And _utilities.TsmIsRunningInLocalMode = True)) Then
             ButtonDownload.Enabled = True
         End If
 
-        If Not ButtonCancel.Enabled And CBool(e.Key = "ButCan.Enable") Then
+        If Not ButtonCancel.Enabled And e.Key = "ButCan.Enable" Then
             ButtonCancel.Enabled = True
         End If
 
-        If Not ButtonScan.Enabled And CBool(e.Key = "ButtonScan.Enable") Then
+        If Not ButtonScan.Enabled And e.Key = "ButtonScan.Enable" Then
             ButtonScan.Enabled = True
         End If
 
         ' Disable keys are checked after the enable keys, but because a key matches only one
         ' check, the order does not change the outcome.
-        If ButtonInstallation.Enabled And CBool(e.Key = "ButInst.Disable") Then
+        If ButtonInstallation.Enabled And e.Key = "ButInst.Disable" Then
             ButtonInstallation.Enabled = False
         End If
 
-        If ButtonDownload.Enabled And CBool(e.Key = "ButDl.Disable") Then
+        If ButtonDownload.Enabled And e.Key = "ButDl.Disable" Then
             ButtonDownload.Enabled = False
         End If
 
-        If ButtonCancel.Enabled And CBool(e.Key = "ButCan.Disable") Then
+        If ButtonCancel.Enabled And e.Key = "ButCan.Disable" Then
             ButtonCancel.Enabled = False
         End If
 
-        If ButtonScan.Enabled And CBool(e.Key = "ButtonScan.Disable") Then
+        If ButtonScan.Enabled And e.Key = "ButtonScan.Disable" Then
             ButtonScan.Enabled = False
         End If
     End Sub

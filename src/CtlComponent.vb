@@ -477,13 +477,13 @@ Partial Public Class CtlComponent
             s = s & "\" & Path.GetFileNameWithoutExtension(_myElement.Filename)
             System.Diagnostics.Process.Start("explorer", """" & _utilities.ApplicationDataPath & "\DWLTmp\" & s & """")
 
-        ElseIf (_myElement.InstallationType <> "DeviceDescription" And _myElement.ComponentState < 4) _
+        ElseIf (_myElement.InstallationType <> "DeviceDescription" And _myElement.ComponentState < RegElement.InstallationState.FileNotLoaded) _
             Or (_myElement.ComponentState = RegElement.InstallationState.FileNotLoaded And _myElement.LocalVersion = _myElement.OnlineVersion) Then
 
-            ' The uninstall branch covers non-device packages whose state compares below 4, and
-            ' packages not loaded whose local and online versions match. The user is warned while
-            ' an uninstall is running; otherwise the removal is only sent after the user answers
-            ' Yes.
+            ' The uninstall branch covers non-device packages whose state compares below
+            ' FileNotLoaded, and packages not loaded whose local and online versions match. The user
+            ' is warned while an uninstall is running; otherwise the removal is only sent after the
+            ' user answers Yes.
             If _utilities.DeinstallationIsRunning Then
                 MessageBoxEx.Show(MainWindow, _utilities.GetText("DeinstallationIsRunning"), MessageBoxIcon.Asterisk)
             Else

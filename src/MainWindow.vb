@@ -293,8 +293,8 @@ Public Class MainWindow
                     ' now load the files listed 
                     ' update _configurationFileList per section so list can easy be generated. 
                     ' downloaded files must be copied to a special folder in AppData to be easy detected. 
-                    _sDownload = _configurationFileList.Item(0).ToString()
-                    _downloadControl.DownloadFileAsync(_utilities.UrlOfControlTxt + _utilities.SSlashBackSign + _configurationFileList.Item(0).ToString(), _utilities.ConfigFilesPath + "\" + _utilities.GetNameFromUrl(_configurationFileList.Item(0).ToString()), False, False, True)
+                    _sDownload = _configurationFileList.Item(0)
+                    _downloadControl.DownloadFileAsync(_utilities.UrlOfControlTxt + _utilities.SSlashBackSign + _configurationFileList.Item(0), _utilities.ConfigFilesPath + "\" + _utilities.GetNameFromUrl(_configurationFileList.Item(0)), False, False, True)
                 Else
                     MessageBoxEx.Show(Me, "Control Datei enthält keine Komponenten!")
                     'No Files in configList
@@ -317,8 +317,8 @@ Public Class MainWindow
                     End If
 
                     If _configurationFileList.Count > 0 Then
-                        _sDownload = _configurationFileList.Item(0).ToString()
-                        _downloadControl.DownloadFileAsync(_utilities.UrlOfControlTxt + _utilities.SSlashBackSign + _configurationFileList.Item(0).ToString(), _utilities.ConfigFilesPath + "\" + _utilities.GetNameFromUrl(_configurationFileList.Item(0).ToString()), False, False, True)
+                        _sDownload = _configurationFileList.Item(0)
+                        _downloadControl.DownloadFileAsync(_utilities.UrlOfControlTxt + _utilities.SSlashBackSign + _configurationFileList.Item(0), _utilities.ConfigFilesPath + "\" + _utilities.GetNameFromUrl(_configurationFileList.Item(0)), False, False, True)
                     Else
                         _sDownload = ""
                     End If
@@ -440,7 +440,7 @@ Public Class MainWindow
                             If _configurationFileList.Count = 0 Then
                                 GoTo bDone
                             End If
-                            _downloadControl.DownloadFileAsync(_utilities.UrlOfControlTxt + _utilities.SSlashBackSign + _configurationFileList.Item(0).ToString(), _utilities.ConfigFilesPath + "\" + _utilities.GetNameFromUrl(_configurationFileList.Item(0).ToString()), True, False, True)
+                            _downloadControl.DownloadFileAsync(_utilities.UrlOfControlTxt + _utilities.SSlashBackSign + _configurationFileList.Item(0), _utilities.ConfigFilesPath + "\" + _utilities.GetNameFromUrl(_configurationFileList.Item(0)), True, False, True)
                             Exit Sub
                         End If
                     End If
@@ -601,7 +601,7 @@ bDone:
             Log.Logger.Log(Nothing, Level.Trace, "Key: " & e.Key, Nothing)
             _bWizDwl = True
             InstallCtl.SetInfoText("Download " & _utilities.SThisApplicationName & " Update")
-            Dim nMsgBox As DialogResult = MessageBoxEx.Show(Me, _utilities.GetText("TsmUpdate"), _utilities.GetText("TsmUpdateTitle"), MessageBoxIcon.Information)
+            MessageBoxEx.Show(Me, _utilities.GetText("TsmUpdate"), _utilities.GetText("TsmUpdateTitle"), MessageBoxIcon.Information)
             StartDownload()
         ElseIf e.Key = "UpdateLng" Then
             Log.Logger.Log(Nothing, Level.Trace, "Key: " & e.Key, Nothing)
@@ -642,7 +642,7 @@ bDone:
             Me.WindowState = FormWindowState.Minimized
             _utilities.DeinstallationIsRunning = True
             For i As Integer = 0 To listRegEl.Count - 1
-                _regElActfirstDwl = CType(listRegEl.Item(i), RegElement)
+                _regElActfirstDwl = listRegEl.Item(i)
                 If _regElActfirstDwl.Key = e.StringValue1 _
                         And _regElActfirstDwl.InstallationType = "Application" _
                         And _regElActfirstDwl.UninstallString <> "" _
@@ -889,7 +889,7 @@ bDone:
                 Exit Function
             End If
 
-            _regElActfirstDwl = CType(listRegEl.Item(i), RegElement)
+            _regElActfirstDwl = listRegEl.Item(i)
             sPackageName = Mid(_regElActfirstDwl.Filename, 1, _regElActfirstDwl.Filename.Length - 4)
             InstallCtl.SetInfoText(_regElActfirstDwl.Filename)
 
@@ -988,7 +988,7 @@ bDone:
             Try
                 For i = 0 To iVal - 1
                     _eGlobalEvent.Send("Event", "IncrementCurrentInstallPacketNumber", "", "")
-                    _regElActfirstDwl = CType(listRegEl.Item(i), RegElement)
+                    _regElActfirstDwl = listRegEl.Item(i)
 
                     Select Case _regElActfirstDwl.InstallationType
                         Case "Application"
@@ -1190,7 +1190,7 @@ bDone:
 
         Dim packageDestinationFolder As String = _utilities.GetApplicationArchivePath()
         If Not Directory.Exists(packageDestinationFolder) Then _utilities.MkDirTsm(packageDestinationFolder)
-        packageDestinationFolder += "\" & Replace(Replace(packageRegistryElement.GetFileComponentUrl().ToString(), "/", "\"), "TSM\", "")
+        packageDestinationFolder += "\" & Replace(Replace(packageRegistryElement.GetFileComponentUrl(), "/", "\"), "TSM\", "")
         If Not Directory.Exists(packageDestinationFolder) Then _utilities.MkDirTsm(packageDestinationFolder)
 
         If packageRegistryElement.Destination <> "" Then

@@ -116,9 +116,9 @@ Public Class RegElement
                 ComponentState = InstallationState.FileNotLoaded
             End If
         Else
-            ' A comparison result of 0 maps to Newer and Equal to Same; Greater, or a zero
-            ' InstallationDate, leads to the cache probes.
-            If _utilities.IsNewVersion(LocalVersion, OnlineVersion) = 0 Then
+            ' Smaller (the online version is older) maps to Newer and Equal to Same; Greater, or a
+            ' zero InstallationDate, leads to the cache probes.
+            If _utilities.IsNewVersion(LocalVersion, OnlineVersion) = TsmUtilities.CheckVersion.Smaller Then
                 ComponentState = InstallationState.Newer
             ElseIf _utilities.IsNewVersion(LocalVersion, OnlineVersion) = TsmUtilities.CheckVersion.Equal Then
                 ComponentState = InstallationState.Same

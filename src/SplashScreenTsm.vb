@@ -10,7 +10,7 @@ Public NotInheritable Class SplashScreenTsm
     Private Sub SplashScreen_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         'Highlights the already started programm
-        Dim p() As Process = Process.GetProcessesByName(Reflection.Assembly.GetExecutingAssembly.GetName.Name.ToString)
+        Dim p() As Process = Process.GetProcessesByName(Reflection.Assembly.GetExecutingAssembly.GetName.Name)
         Log.Debug("Instanz: " & p.Length)
         If p.Length > 1 Then
             Log.Debug("SW Wizard ist bereits gestartet: " & p.Length)

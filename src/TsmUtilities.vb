@@ -235,7 +235,7 @@ Public Class TsmUtilities
         ' baseline, so 144 DPI gives a factor of 1.5.
         Using form As New Form()
             Dim g As Graphics = form.CreateGraphics()
-            _DpiScalingFactor = CType(g.DpiX / 96, Double)
+            _DpiScalingFactor = g.DpiX / 96
             g.Dispose()
         End Using
 
@@ -550,7 +550,7 @@ Public Class TsmUtilities
 
         Dim sHelp As String
         Dim syear, smonth, sday As String
-        sHelp = longValue.ToString.ToString
+        sHelp = longValue.ToString
         syear = Microsoft.VisualBasic.Left(sHelp, 4)
         smonth = Mid(sHelp, 5, 2)
         sday = Microsoft.VisualBasic.Right(sHelp, 2)
@@ -843,7 +843,7 @@ Public Class TsmUtilities
                     Registry.LocalMachine _
                         .OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Uninstall\" & strKeyName)
 
-                sRegKey = strKeyName.ToString()
+                sRegKey = strKeyName
 
                 sUninstallApp = GetStringRegValue(oKey, "DisplayName", "")
 
@@ -957,9 +957,9 @@ Public Class TsmUtilities
 
                 element = New RegElement()
 
-                sRegKey = strKeyName.ToString()
+                sRegKey = strKeyName
 
-                element.Key = strKeyName.ToString()
+                element.Key = strKeyName
 
                 element.Name = GetStringRegValue(oKey, "DisplayName", "")
 
