@@ -57,26 +57,6 @@ Public NotInheritable Class MessageBoxEx
     End Structure
 
 #End Region ' Structures
-    
-#Region "Enums"
-    
-    ''' <summary>
-    ''' CBT hook codes; MessageBoxProc waits for WM_INITDIALOG, not for one of these.
-    ''' </summary>
-    Enum CbtHookAction As UInteger
-        HcbtMovesize = &H0
-        HcbtMinmax = &H1
-        HcbtQs = &H2
-        HcbtCreatewnd = &H3
-        HcbtDestroywnd = &H4
-        HcbtActivate = &H5
-        HcbtClickskipped = &H6
-        HcbtKeyskipped = &H7
-        HcbtSyscommand = &H8
-        HcbtSetfocus = &H9
-    End Enum
-
-#End Region ' Enums
 
 #Region "Methodes"
     
