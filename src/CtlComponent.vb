@@ -200,7 +200,8 @@ Partial Public Class CtlComponent
     ''' While the row is open, caps the info label width so its text wraps; a MaximumSize height of
     ''' 0 leaves the height unlimited, so the label grows downward. For example, a left panel 422
     ''' wide at factor 1 gives 422 - (10 + 20) = 392; the panel width is already scaled, so only the
-    ''' margins are scaled here. The label keeps its X, is moved to a scaled 45 Y and stretched to the panel width.
+    ''' margins are scaled here. The label keeps its X, is moved to a scaled 45 Y and stretched to
+    ''' the panel width.
     ''' </summary>
     Private Sub CtlComponent_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
 
